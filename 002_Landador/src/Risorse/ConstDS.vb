@@ -1,0 +1,5 @@
+Namespace Risorse
+Partial Class ConstDS
+
+End Class
+End Namespace
