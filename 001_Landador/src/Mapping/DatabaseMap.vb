@@ -11,7 +11,7 @@ Namespace Mapping
     ''' VarChanged handling to the new variable.
     ''' </summary>
     Public Class DatabaseMap
-        Inherits Landador.Mapping.Driver.Map
+        Inherits Map
 
         Public Sub New(ByVal item As Variabile)
             Me.Item = item
