@@ -16,6 +16,10 @@ Public Class ServiceSettings
   Public Property SettingsServiceLog As Landador.McLog.ImpostazioniLog
   Public Property ProjectFile As String = String.Empty
   Public Property Language As Languages = Languages.English
+  ''' <summary>
+  ''' Address of the client channel (NetTcpBinding); it points at this machine unless changed.
+  ''' </summary>
+  Public Property ChannelAddress As String = "net.tcp://localhost:8523/Landador/ServiceChannel"
 
   Public Sub New()
     MyBase.New()

@@ -19,7 +19,8 @@ Module modMain
     <STAThread()> _
     Public Sub Main()
         ' Without an interactive session the process runs as the service and never starts the GUI.
-        If Not Environment.UserInteractive Then
+        ' Mono always reports no interactive session: there only mono-service means a service.
+        If Not Environment.UserInteractive AndAlso (Type.GetType("Mono.Runtime") Is Nothing OrElse Environment.GetCommandLineArgs()(0).EndsWith("mono-service.exe")) Then
             mLandadorApplication.InitService(True, True)
             Exit Sub
         End If
