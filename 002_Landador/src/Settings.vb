@@ -165,6 +165,12 @@ Public Class Settings
         End Set
     End Property
 
+    ''' <summary>
+    ''' Where the update check reads the newest version ({0} = product id): a file or an http
+    ''' address on this machine unless changed.
+    ''' </summary>
+    Public Property UpdateAddress As String = "http://localhost:8080/landador/{0}.txt"
+
     Public Property DatabaseMappingSetting As Landador.Mapping.MappingSetting
         Get
             Return Me.mDatabaseMappingSetting
