@@ -13,8 +13,6 @@ Namespace Finestre
         Inherits System.Windows.Forms.Form
         Implements ILandadorFormMain
 
-        Private Const IMP_EXP_INTESTAZIONE As String = "Name;RefreshTime;Tipo;Indirizzo;TipoDati;Bit;Attivo;Description"
-
         ' Nome file configurazione corrente
         ' Appunti
 
@@ -125,7 +123,7 @@ Namespace Finestre
                         ' Mostra form solo se non e' gia stato scelto 'xxx For All'
                         If result = frmMsgCopia.FormCopiaReturn.Cancel OrElse
                             result = frmMsgCopia.FormCopiaReturn.Overwrite OrElse
-                            result = frmMsgCopia.FormCopiaReturn.Add OrElse
+                            result = frmMsgCopia.FormCopiaReturn.Rename OrElse
                             result = frmMsgCopia.FormCopiaReturn.Tralascia Then
                             result = frmMsgCopia.ShowFormCopia(var, True, Nothing)
                         End If
@@ -149,7 +147,7 @@ Namespace Finestre
                         End If
                         ' Tralascia matches neither branch, so that duplicate row is skipped
                         ' without being logged.
-                        If result = frmMsgCopia.FormCopiaReturn.Add OrElse result = frmMsgCopia.FormCopiaReturn.RenameAll Then
+                        If result = frmMsgCopia.FormCopiaReturn.Rename OrElse result = frmMsgCopia.FormCopiaReturn.RenameAll Then
                             var.Name = disp.GetUniqueVarName(var.Name)
                             disp.Variabili.Add(var)
                             mLandadorApplication.Logger.WriteInfo(Resources.TestiCommon.ImportAdd.FormatWith(row, var.Name), True)
@@ -221,8 +219,8 @@ exit_sub:
                 tipoDati = CType([Enum].Parse(GetType(Driver.ProtocolDataType), cols(4).Trim()), Driver.ProtocolDataType)
                 ' Coils and input contacts hold single bits, so Bool is the only data type allowed
                 ' for them.
-                If (out.Tipo = Driver.ProtocolArea.InputContacts OrElse out.Tipo = Driver.ProtocolArea.Coils) AndAlso
-                    tipoDati <> Driver.ProtocolDataType.Bool Then
+                If (out.Tipo = Driver.ProtocolArea.InputCoil OrElse out.Tipo = Driver.ProtocolArea.OutputCoil) AndAlso
+                    tipoDati <> Driver.ProtocolDataType.TYPE_BOOLEAN Then
                     errorStr = Resources.TestiComuni.TipoDato & Resources.TestiCommon.ImportErrorNotCompatible
                     Return False
                 End If
@@ -232,8 +230,8 @@ exit_sub:
             End Try
             out.TipoDati = tipoDati
             ' Bit
-            If (out.Tipo = Driver.ProtocolArea.Inputs OrElse out.Tipo = Driver.ProtocolArea.HoldingRegisters) AndAlso
-                tipoDati = Driver.ProtocolDataType.Bool Then
+            If (out.Tipo = Driver.ProtocolArea.InputRegister OrElse out.Tipo = Driver.ProtocolArea.OutputRegister) AndAlso
+                tipoDati = Driver.ProtocolDataType.TYPE_BOOLEAN Then
                 Dim bit As Integer
                 If Integer.TryParse(cols(5).Trim(), bit) Then
                     If bit < 0 Then

@@ -13,14 +13,6 @@ Namespace Finestre
         Inherits System.Windows.Forms.Form
         Implements ILandadorFormMain
 
-        Private Enum SelectedControl
-            None = 0
-            TV_Connection = 1
-            TV_Device = 2
-            DeviceVar = 3
-            ConnDevice = 4
-        End Enum
-
 #Region "Impostazione Colonne Grid"
 
         ''' <summary>
