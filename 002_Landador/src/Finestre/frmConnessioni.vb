@@ -505,13 +505,13 @@ Friend Class frmConnessioni
 
     Private Sub performScroll(ByVal type As Landador.Controlli.NavigationBar.PerformScrollType)
         Select Case type
-            Case Landador.Controlli.NavigationBar.PerformScrollType.Start
+            Case Landador.Controlli.NavigationBar.PerformScrollType.First
                 doScroll(0)
-            Case Landador.Controlli.NavigationBar.PerformScrollType.FWD
+            Case Landador.Controlli.NavigationBar.PerformScrollType.Next
                 doScroll(elementIndex + 1)
-            Case Landador.Controlli.NavigationBar.PerformScrollType.BWD
+            Case Landador.Controlli.NavigationBar.PerformScrollType.Previous
                 doScroll(elementIndex - 1)
-            Case Landador.Controlli.NavigationBar.PerformScrollType.Fine
+            Case Landador.Controlli.NavigationBar.PerformScrollType.Last
                 doScroll(elementsCount - 1)
         End Select
     End Sub

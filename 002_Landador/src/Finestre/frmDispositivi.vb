@@ -320,9 +320,9 @@ Friend Class frmDispositivi
         Select Case type
             Case NavigationBar.PerformScrollType.first
                 doScroll(0)
-            Case NavigationBar.PerformScrollType.forward
+            Case NavigationBar.PerformScrollType.Next
                 doScroll(elementIndex + 1)
-            Case NavigationBar.PerformScrollType.backward
+            Case NavigationBar.PerformScrollType.Previous
                 doScroll(elementIndex - 1)
             Case NavigationBar.PerformScrollType.last
                 doScroll(elementsCount - 1)

@@ -347,7 +347,7 @@ Public Class frmConnessioni
 		Select Case type
 			Case NavigationBar.PerformScrollType.First : doScroll(0)
 			Case NavigationBar.PerformScrollType.Next : doScroll(elementIndex + 1)
-			Case NavigationBar.PerformScrollType.Prior : doScroll(elementIndex - 1)
+			Case NavigationBar.PerformScrollType.Previous : doScroll(elementIndex - 1)
 			Case NavigationBar.PerformScrollType.Last : doScroll(elementsCount - 1)
 		End Select
 	End Sub

@@ -548,15 +548,15 @@ Public Class frmDispositivi
     End Sub
 
     Private Sub performScroll(ByVal type As NavigationBar.PerformScrollType)
-        ' MOVE_DOWN and MOVE_UP are not bounds-checked here, unlike the PageDown and PageUp keys.
+        ' Next and Previous are not bounds-checked here, unlike the PageDown and PageUp keys.
         Select Case type
-            Case NavigationBar.PerformScrollType.FIRST_ELEMENT
+            Case NavigationBar.PerformScrollType.First
                 doScroll(0)
-            Case NavigationBar.PerformScrollType.MOVE_DOWN
+            Case NavigationBar.PerformScrollType.Next
                 doScroll(elementIndex + 1)
-            Case NavigationBar.PerformScrollType.MOVE_UP
+            Case NavigationBar.PerformScrollType.Previous
                 doScroll(elementIndex - 1)
-            Case NavigationBar.PerformScrollType.LAST_ELEMENT
+            Case NavigationBar.PerformScrollType.Last
                 doScroll(elementsCount - 1)
         End Select
     End Sub

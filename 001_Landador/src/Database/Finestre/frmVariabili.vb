@@ -283,8 +283,8 @@ Friend Class frmVariabili : Inherits Form
     Private Sub performScroll(ByVal type As NavigationBar.PerformScrollType)
         Select Case type
             Case NavigationBar.PerformScrollType.First : doScroll(0)
-            Case NavigationBar.PerformScrollType.Forward : doScroll(elementIndex + 1)
-            Case NavigationBar.PerformScrollType.Back : doScroll(elementIndex - 1)
+            Case NavigationBar.PerformScrollType.Next : doScroll(elementIndex + 1)
+            Case NavigationBar.PerformScrollType.Previous : doScroll(elementIndex - 1)
             Case NavigationBar.PerformScrollType.Last : doScroll(elementsCount - 1)
         End Select
     End Sub

@@ -1,0 +1,10 @@
+Namespace Controlli
+
+    ''' <summary>
+    ''' ComboBox dei dialoghi.
+    ''' </summary>
+    Public Class ComboBoxEx2
+        Inherits ComboBox
+    End Class
+
+End Namespace
