@@ -1,8 +1,10 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Windows.Forms
 Imports System.Xml.Serialization
 Imports Landador.Modbus
+Imports Landador.ModbusUI
 
 Public Class ModbusSlaveTests
     Implements IDisposable
@@ -111,6 +113,96 @@ Public Class ModbusSlaveTests
         Assert.Same(slave, v.MemoryArea.Slave)
         v.Value = "Ciao!!"
         Assert.Equal("Ciao!", v.Value)
+    End Sub
+
+    ''' <summary>
+    ''' L'altro capo di una mappatura, al posto della variabile di campo (Driver.Variabile non si
+    ''' compila ancora): tiene ciò che riceve.
+    ''' </summary>
+    Private Class Campo
+        Inherits Landador.Mapping.Map
+        Public ReadOnly Scritti As New List(Of Object)
+        Public Overrides ReadOnly Property Parameters As List(Of String)
+            Get
+                Return New List(Of String) From {"C", "D", "V"}
+            End Get
+        End Property
+        Public Overrides Sub Write(o As Object)
+            Scritti.Add(o)
+        End Sub
+        Public Overrides ReadOnly Property IsWritable As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+        Public Overrides Function GetValue() As Object
+            Return Nothing
+        End Function
+        Public Overrides Function GetQuality() As Landador.Mapping.Quality
+            Return Landador.Mapping.Quality.Good
+        End Function
+        Public Overrides Function GetValueToString() As String
+            Return String.Empty
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Mappatura_IlValoreDelCampoArrivaAlMaster_LaScritturaFC6ArrivaAlCampo()
+        Dim v As New Variable With {.Name = "0", .AddressBase1 = 2, .DataType = ModbusSlaveDataType.TYPE_INT}
+        mArea.Variables.Add(v)
+        Dim campo As New Campo()
+        Dim m As New Landador.Mapping.Mapping(campo, New Landador.Mapping.ModbusSlaveMap(v))
+        ' Come Project.CheckMappings a ogni chiusura dell'editor: la mappa sostituita non scrive più.
+        m.Map2 = New Landador.Mapping.ModbusSlaveMap(v)
+        Assert.Equal({"S1", "HR", "0"}, m.ParametersMap2)
+        ' Come ModbusMap quando la variabile di campo si aggiorna.
+        campo.MappedVar.Write(CShort(-5))
+        Assert.Equal(New Byte() {3, 2, &HFF, &HFB}, richiesta(3, 0, 1, 0, 1))
+        richiesta(6, 0, 1, 0, 42)
+        Assert.Equal(New Object() {CShort(42)}, campo.Scritti.ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Un rilascio sul bit 2 del registro 3: prima due soli booleani (tolgono i bit 2 e 3), poi
+    ''' tre registri da 4 (tolgono l'intero in 4 e il reale in 6-7); le mappature tolte spariscono
+    ''' da lista e dizionario.
+    ''' </summary>
+    <Fact>
+    Public Sub ControlloSlave_EliminaVariabiliTogliePostiEMappatureDelRilascio()
+        Dim dizionario As New Dictionary(Of Variable, Landador.Mapping.Mapping)
+        Dim mappature As New List(Of Landador.Mapping.Mapping)
+        Dim vars = {New Variable With {.Name = "b2", .AddressBase1 = 3, .DataType = ModbusSlaveDataType.TYPE_BOOLEAN, .Bit = 2},
+                    New Variable With {.Name = "b5", .AddressBase1 = 3, .DataType = ModbusSlaveDataType.TYPE_BOOLEAN, .Bit = 5},
+                    New Variable With {.Name = "i", .AddressBase1 = 4, .DataType = ModbusSlaveDataType.TYPE_INT},
+                    New Variable With {.Name = "r", .AddressBase1 = 6, .DataType = ModbusSlaveDataType.TYPE_REAL}}
+        For Each v In vars
+            mArea.Variables.Add(v)
+            Dim m As New Landador.Mapping.Mapping(New Campo(), New Landador.Mapping.ModbusSlaveMap(v))
+            mappature.Add(m)
+            dizionario.Add(v, m)
+        Next
+        Using f As New Form()
+            Dim ctl As New ModbusSlaveControl With {.Dock = DockStyle.Fill}
+            f.Controls.Add(ctl)
+            f.Show()
+            ctl.UpdateTV(mSlaves, dizionario, mappature)
+            Dim inizio As UShort, bit As Integer
+            AddHandler ctl.DragDrop, Sub(s, e)
+                                         Assert.True(ctl.GetStartingRow(inizio, bit))
+                                         ctl.EliminaVariabili(True, inizio, 0)
+                                     End Sub
+            ' Righe: indirizzo 1, 2, poi i 16 bit del registro 3.
+            Dim grd = ctl.Controls.OfType(Of DataGridView)().Single()
+            Dim p = grd.PointToScreen(grd.GetRowDisplayRectangle(4, False).Location + New Drawing.Size(5, 5))
+            Dim rilascio As New DragEventArgs(New DataObject(New List(Of String) From {"x", "y"}), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move)
+            GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grd, {rilascio})
+            Assert.Equal(3US, inizio)
+            Assert.Equal(2, bit)
+            ctl.EliminaVariabili(False, 4US, 3)
+        End Using
+        Assert.Equal({"b5"}, mArea.Variables.Select(Function(v) v.Name))
+        Assert.Equal({"b5"}, dizionario.Keys.Select(Function(v) v.Name))
+        Assert.Same(dizionario(vars(1)), mappature.Single())
     End Sub
 
 End Class

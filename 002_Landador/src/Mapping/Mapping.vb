@@ -22,7 +22,8 @@ Namespace Mapping
         End Sub
 
         ''' <summary>
-        ''' Impostare una mappa la collega all'altra (MappedVar in entrambi i sensi).
+        ''' Impostare una mappa la collega all'altra (MappedVar in entrambi i sensi); la mappa
+        ''' sostituita resta senza MappedVar, così i suoi eventi non scrivono più.
         ''' </summary>
         <XmlIgnore()>
         Public Property Map1 As Map
@@ -30,6 +31,7 @@ Namespace Mapping
                 Return mMap1
             End Get
             Set(value As Map)
+                If mMap1 IsNot Nothing AndAlso mMap1 IsNot value Then mMap1.MappedVar = Nothing
                 mMap1 = value
                 collega()
             End Set
@@ -41,6 +43,7 @@ Namespace Mapping
                 Return mMap2
             End Get
             Set(value As Map)
+                If mMap2 IsNot Nothing AndAlso mMap2 IsNot value Then mMap2.MappedVar = Nothing
                 mMap2 = value
                 collega()
             End Set
