@@ -1,0 +1,21 @@
+Namespace Data
+
+  ''' <summary>
+  ''' Tipi dei campi di un database. I valori sono gli ID di Definition.ElencoTipoDati e sono gli
+  ''' stessi di Database.Driver.TipoDatiEnum: Variabile.TipoDati è letto come l'uno e come l'altro.
+  ''' </summary>
+  Public Enum DatabaseDataType
+    [BOOLEAN] = 0
+    [BYTE] = 1
+    INT16 = 2
+    INT32 = 3
+    INT64 = 4
+    [SINGLE] = 5
+    [DOUBLE] = 6
+    [STRING] = 7
+    db_datetime = 8
+    db_integer = INT32
+    [Integer] = INT32
+  End Enum
+
+End Namespace
