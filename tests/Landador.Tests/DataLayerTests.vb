@@ -2,6 +2,7 @@ Imports System.Data
 Imports System.Globalization
 Imports System.IO
 Imports Landador.Data
+Imports Landador.Data.Connection
 Imports Landador.Data.Layer
 
 ''' <summary>
@@ -95,10 +96,35 @@ Public Class DataLayerTests
       esegui(dl, "INSERT INTO [Dueve] VALUES (1;""a;b"";NULL)")
       esegui(dl, "UPDATE {1} SET {0} = {2}", "Valore", "Dueve", "7.5")
       Dim row As DataRow = primaRiga(dl, "Dueve").Rows(0)
-      Assert.Equal({"1", "a;b", "7.5"}, row.ItemArray.Select(Function(o) CStr(o)))
+      ' Numeri scritti in cultura invariante: la rilettura di Dispositivo li converte con la cultura corrente.
+      Dim cultura As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+      Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("it-IT")
+      Try
+        Assert.Equal(1, CInt(row(0)))
+        Assert.Equal("a;b", CStr(row(1)))
+        Assert.Equal(7.5, CDbl(row(2)))
+      Finally
+        Threading.Thread.CurrentThread.CurrentCulture = cultura
+      End Try
       dl.Sql = "INSERT INTO [Dueve] VALUES (2;3)"
       dl.ExecuteNonQuery()
       Assert.True(dl.IsError)
+    End Using
+  End Sub
+
+  ' La finestra della stringa di connessione: chiavi sinonime lette, porta predefinita aggiunta.
+  <Theory>
+  <InlineData(DataSources.MYSQL, DatabaseTypes.MySql, "Host=127.0.0.1;Initial Catalog=landador_test;Uid=landador;Pwd=landador")>
+  <InlineData(DataSources.POSTGRESQL, DatabaseTypes.PostgreSQL, "Server=127.0.0.1;Database=landador_test;User ID=landador;Password=landador")>
+  Public Sub StringaConnessione_DallaFinestraApreIlDatabase(ByVal source As DataSources, ByVal tipo As DatabaseTypes, ByVal connessione As String)
+    Dim risultato As String
+    Using frm As New frmStringaConnessione(source, connessione)
+      risultato = frm.StringaConnessione
+    End Using
+    Assert.Contains("Port=", risultato)
+    Using dl As DataLayer = DataLayerFactory.GetInstance(tipo, risultato, False)
+      dl.Open()
+      Assert.True(dl.Connected, dl.LastError)
     End Using
   End Sub
 

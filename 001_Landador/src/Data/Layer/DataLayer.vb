@@ -184,7 +184,8 @@ Namespace Data.Layer
 #Region "Connessione"
     Public Sub Open()
       Try
-        If mConnection.State <> ConnectionState.Closed Then mConnection.Close()
+        If mConnection.State = ConnectionState.Open Then Return
+        If mConnection.State = ConnectionState.Broken Then mConnection.Close()
         mConnection.ConnectionString = mConnectionString
         mConnection.Open()
       Catch ex As Exception

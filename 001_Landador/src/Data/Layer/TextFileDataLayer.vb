@@ -1,4 +1,5 @@
 Imports System.Data.Common
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -111,14 +112,14 @@ Namespace Data.Layer
 
       Dim table As New DataTable(nome(m.Groups("t").Value))
       For Each campo As String In dividi(righe(0), SEPARATORE)
-        table.Columns.Add(campo, GetType(String))
+        table.Columns.Add(campo, GetType(Object))
       Next
       For i As Integer = 1 To Math.Min(righe.Length - 1, massimo)
         If righe(i).Length = 0 Then Continue For
         Dim row As DataRow = table.NewRow()
         Dim campi As List(Of String) = dividi(righe(i), SEPARATORE)
         For c As Integer = 0 To Math.Min(campi.Count, table.Columns.Count) - 1
-          If campi(c).Length > 0 Then row(c) = testo(campi(c))
+          If campi(c).Length > 0 Then row(c) = valoreCampo(campi(c))
         Next
         table.Rows.Add(row)
       Next
@@ -157,11 +158,18 @@ Namespace Data.Layer
       Return testo
     End Function
 
-    ''' <summary>Un campo del file come testo: senza virgolette, con le virgolette doppie ridotte.</summary>
-    Private Shared Function testo(ByVal campo As String) As String
+    ''' <summary>
+    ''' Un campo del file come valore: una stringa tra virgolette come testo (virgolette doppie
+    ''' ridotte), un numero (scritto con la cultura invariante) come Long o Double, il resto come testo.
+    ''' </summary>
+    Private Shared Function valoreCampo(ByVal campo As String) As Object
       If campo.Length >= 2 AndAlso campo.StartsWith("""") AndAlso campo.EndsWith("""") Then
         Return campo.Substring(1, campo.Length - 2).Replace("""""", """")
       End If
+      Dim intero As Long
+      If Long.TryParse(campo, NumberStyles.Integer, CultureInfo.InvariantCulture, intero) Then Return intero
+      Dim reale As Double
+      If Double.TryParse(campo, NumberStyles.Float, CultureInfo.InvariantCulture, reale) Then Return reale
       Return campo
     End Function
 

@@ -265,7 +265,7 @@ Public Class frmConnessioni
 	Private Sub btnStringaConnessione_Click(sender As Object, e As EventArgs) Handles btnStringaConnessione.Click
 		Dim lStringa As String = txtStringaConnessione.Text
 		Select Case CType(cmbDatabaseType.SelectedValue, DatabaseTypes)
-			Case DatabaseTypes.MsAccess
+			Case DatabaseTypes.Access
 				DataConnection.ConfigureConnectionString(DataSources.MSACCESS, lStringa)
 			Case DatabaseTypes.MsSql
 				DataConnection.ConfigureConnectionString(DataSources.MSSQL, lStringa)
