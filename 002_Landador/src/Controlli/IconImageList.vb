@@ -18,7 +18,8 @@ Namespace Controlli
             "Taglia", "Copia", "Incolla", "Elimina", "Proprieta",
             "Connessione", "Dispositivo", "Variabile", "Comando", "ModbusSlave", "Mapping", "Database", "MappingDatabase",
             "Opzioni", "OpzioniOPC", "ConfigServer", "TopMost", "Italiano", "Inglese",
-            "Guida", "Aggiornamento", "Start", "Stop", "Su", "Giu", "Log", "Chiudi", "StringaConnessione"}
+            "Guida", "Aggiornamento", "Start", "Stop", "Su", "Giu", "Log", "Chiudi", "StringaConnessione",
+            "Scaling", "Tabella", "Campo"}
 #End Region
 
 #Region " Variabili private "

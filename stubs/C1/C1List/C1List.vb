@@ -1,8 +1,8 @@
 ' Stand-in for the ComponentOne WinForms list (C1.Win.C1List.C1List), a commercial library that can't be
 ' had here: a multi-column, multi-select list of a bound list, written from Landador's calls
 ' (frmCommands), drawn by the grid stand-in it hosts. PropBag holds its columns in the grid's ColumnInfo
-' format ("Name,Caption,Width[,Flags[,Format]]" split by ";"); Name is the column's key for
-' Columns(name) and its first DataField.
+' format ("Name,Caption,Width[,Flags[,Format[,DataField]]]" split by ";"); Name is the column's key for
+' Columns(name) and its DataField unless a sixth field names another.
 
 Imports System.Drawing.Printing
 Imports Griglia = C1.Win.C1FlexGrid
@@ -75,8 +75,12 @@ Namespace C1.Win.C1List
                 mPropBag = value
                 mGrid.ColumnInfo = value
                 mColonne.Clear()
+                Dim voci() As String = If(value, String.Empty).Split(";"c).Where(Function(v) v.Trim.Length > 0).ToArray()
                 For i As Integer = 0 To mGrid.Cols.Count - 1
                     mColonne.Add(New ListColumn(mGrid.Cols(i).Name, mGrid.Cols(i)))
+                    ' A sixth field is the column's DataField when it differs from its name.
+                    Dim p() As String = voci(i).Split(","c)
+                    If p.Length > 5 AndAlso p(5).Trim.Length > 0 Then mColonne(i).DataField = p(5).Trim
                 Next
             End Set
         End Property
