@@ -31,10 +31,10 @@ Partial Friend Class LandadorApplication
     Friend Sub PreparaServizio()
         InitComune()
         mServiceSetting = ServiceSettings.RestoreOrEmpty(FileImpostazioniServizio)
-        mServiceLogger = New McLog.Log(NomeFileLog("LandadorService.log"))
+        mServiceLogger = New McLog.Log("LandadorService")
         If mServiceSetting.SettingsServiceLog IsNot Nothing Then mServiceLogger.Impostazioni = mServiceSetting.SettingsServiceLog
         mSetting = Settings.RestoreOrEmpty(FileImpostazioni)
-        msLogger = New McLog.Log(NomeFileLog("Landador.log"))
+        msLogger = New McLog.Log("Landador")
         If mSetting.SettingsLog IsNot Nothing Then msLogger.Impostazioni = mSetting.SettingsLog
         Language = mServiceSetting.Language
         SetHelpFile(Language)
@@ -140,7 +140,7 @@ Partial Friend Class LandadorApplication
     Public Sub StartServiceChannel()
         If mServiceHost IsNot Nothing Then Exit Sub
         Dim host As New ServiceHost(GetType(ServiceChannel))
-        host.AddServiceEndpoint(GetType(IServiceChannel), New NetTcpBinding(SecurityMode.None), mServiceSetting.ChannelAddress)
+        host.AddServiceEndpoint(GetType(Communication.IServiceChannel), New NetTcpBinding(SecurityMode.None), mServiceSetting.ChannelAddress)
         host.Open()
         mServiceHost = host
     End Sub

@@ -41,7 +41,7 @@ Partial Friend Class LandadorApplication
         InitComune()
         mSetting = Settings.RestoreOrEmpty(FileImpostazioni)
         msFormMain = New Finestre.frmMain(Me)
-        msLogger = New McLog.Log(NomeFileLog("Landador.log"))
+        msLogger = New McLog.Log("Landador")
         With msLogger
             .LogControl = CType(msFormMain, ILandadorFormMain).LogControl
             If mSetting.SettingsLog IsNot Nothing Then .Impostazioni = mSetting.SettingsLog
@@ -57,7 +57,7 @@ Partial Friend Class LandadorApplication
     Private Sub InitComune()
         msConfig = New Risorse.Configuration()
         msConfig.Load()
-        mHTMLHelp = New Configurazione.HTMLHelp()
+        mHTMLHelp = New Configurazione.HTMLHelp(CartellaGuida(Languages.ITALIAN))
         mLicense = New Reg.License(Me)
     End Sub
 
@@ -72,8 +72,11 @@ Partial Friend Class LandadorApplication
         End Get
     End Property
 
-    Private Shared Function NomeFileLog(ByVal nome As String) As String
-        Return Path.Combine(CartellaDati, nome)
+    ''' <summary>
+    ''' Cartella degli argomenti della guida nella lingua indicata (Help\it, Help\en).
+    ''' </summary>
+    Private Shared Function CartellaGuida(ByVal lang As Languages) As String
+        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Help", If(lang = Languages.ENGLISH, "en", "it"))
     End Function
 #End Region
 
@@ -164,7 +167,7 @@ Partial Friend Class LandadorApplication
 
 #Region "Guida, lingua e licenza"
     Public Sub SetHelpFile(ByVal lang As Languages)
-        mHTMLHelp.Lingua = If(lang = Languages.English, "en", "it")
+        mHTMLHelp.Cartella = CartellaGuida(lang)
     End Sub
 
     ''' <summary>

@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
 Imports Landador.Extensions
+Imports Landador.Utils
 
 Namespace Reg
     ''' <summary>

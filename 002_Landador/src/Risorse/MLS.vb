@@ -1,6 +1,6 @@
 ''' <summary>
-''' Testi della licenza, della registrazione, della finestra Informazioni e del controllo degli
-''' aggiornamenti (MLS.resx, inglese in MLS.en.resx).
+''' Testi della licenza, della registrazione, della finestra Informazioni, delle opzioni di debug
+''' e del controllo degli aggiornamenti (MLS.resx, inglese in MLS.en.resx).
 ''' </summary>
 Friend Class MLS
 
@@ -112,6 +112,60 @@ Friend Class MLS
     Friend Shared ReadOnly Property AggiornamentoNonRaggiungibile() As String
         Get
             Return ResourceManager.GetString("AggiornamentoNonRaggiungibile", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property OpzioniDebug() As String
+        Get
+            Return ResourceManager.GetString("OpzioniDebug", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogInfo() As String
+        Get
+            Return ResourceManager.GetString("LogInfo", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogErrori() As String
+        Get
+            Return ResourceManager.GetString("LogErrori", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogEccezioni() As String
+        Get
+            Return ResourceManager.GetString("LogEccezioni", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogTrace() As String
+        Get
+            Return ResourceManager.GetString("LogTrace", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogDati() As String
+        Get
+            Return ResourceManager.GetString("LogDati", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogSuFile() As String
+        Get
+            Return ResourceManager.GetString("LogSuFile", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property LogCartella() As String
+        Get
+            Return ResourceManager.GetString("LogCartella", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property Guida() As String
+        Get
+            Return ResourceManager.GetString("Guida", resourceCulture)
         End Get
     End Property
 

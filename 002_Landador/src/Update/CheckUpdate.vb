@@ -32,7 +32,7 @@ Namespace Update
         ''' confronta con AssemblyVersion.Version.
         ''' </summary>
         Friend Shared Function Verifica(ByVal indirizzo As String, ByRef versioneRecente As String) As Esito
-            Dim recente As Version = Nothing
+            Dim recente As System.Version = Nothing
             Try
                 Using wc As New WebClient()
                     versioneRecente = wc.DownloadString(indirizzo).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)(0).Trim()
@@ -40,8 +40,8 @@ Namespace Update
             Catch ex As Exception
                 Return Esito.NonRaggiungibile
             End Try
-            If Not Version.TryParse(versioneRecente, recente) Then Return Esito.NonRaggiungibile
-            Return If(recente > Version.Parse(AssemblyVersion.Version), Esito.Aggiornamento, Esito.UltimaVersione)
+            If Not System.Version.TryParse(versioneRecente, recente) Then Return Esito.NonRaggiungibile
+            Return If(recente > System.Version.Parse(AssemblyVersion.Version), Esito.Aggiornamento, Esito.UltimaVersione)
         End Function
 
     End Class

@@ -287,7 +287,7 @@ Namespace Database.Driver
     End Sub
 
     Private Sub mConn_Connected(ByVal sender As Object, ByVal e As System.Data.StateChangeEventArgs) Handles mConn.StateChange
-      Logger.WriteTrace(testoLog(Risorse.TestiDatabase.StatoConnessione.FormatWith(e.CurrentState)), True)
+      Logger.WriteTrace(testoLog(Global.Landador.Risorse.TestiDatabase.StatoConnessione.FormatWith(e.CurrentState)), True)
 
       Select Case e.CurrentState
         Case ConnectionState.Closed
@@ -326,7 +326,7 @@ Namespace Database.Driver
     Public Sub Connetti()
       ' A disabled connection never opens and starts no device timers.
       If Not mEnabled Then Return
-      Logger.WriteInfo(testoLog(Risorse.TestiCommon.Connetti.FormatWith(mName)), True)
+      Logger.WriteInfo(testoLog(Global.Landador.Risorse.TestiCommon.Connetti.FormatWith(mName)), True)
       initTimers()
 
       'Sub for opening the Data Base when the project is started
@@ -377,7 +377,7 @@ Namespace Database.Driver
         disposeDataLayer()
       End SyncLock
       Status = StatoEnum.Disconnesso
-      Logger.WriteInfo(testoLog(Risorse.TestiComuni.disconnesso), True)
+      Logger.WriteInfo(testoLog(Global.Landador.Risorse.TestiComuni.disconnesso), True)
     End Sub
 
     ''' <summary>
@@ -435,8 +435,8 @@ Namespace Database.Driver
 
 
     Friend Function testoLog(ByVal disp As Dispositivo, ByVal msg As String) As String
-      If disp Is Nothing Then Return Risorse.TestiDatabase.ConnessioneLog.FormatWith(mName, msg)
-      Return Risorse.TestiDatabase.ConnessioneDispositivo.FormatWith(mName, disp.Name, msg)
+      If disp Is Nothing Then Return Global.Landador.Risorse.TestiDatabase.ConnessioneLog.FormatWith(mName, msg)
+      Return Global.Landador.Risorse.TestiDatabase.ConnessioneDispositivo.FormatWith(mName, disp.Name, msg)
     End Function
 
     Private Function testoLog(ByVal msg As String) As String
@@ -517,7 +517,7 @@ Namespace Database.Driver
           ' This gives the current culture's "G" form plus milliseconds, for example
           ' "...14:03:07.250".
           Dim str As String = timestamp.ToString("G") & "." & timestamp.ToString("fff")
-          Logger.WriteTrace(testoLog(dispositivo, Risorse.TestiDatabase.InseritoCampione.FormatWith(str)), True)
+          Logger.WriteTrace(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.InseritoCampione.FormatWith(str)), True)
         End If
       Catch ex As Exception
         Status = StatoEnum.Errore
@@ -618,7 +618,7 @@ Namespace Database.Driver
             Status = StatoEnum.Errore
             Logger.WriteError(testoLog(dispositivo, DL.LastError), True)
           Else
-            Logger.WriteTrace(testoLog(dispositivo, Risorse.TestiDatabase.AggiuntaRiga), True)
+            Logger.WriteTrace(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.AggiuntaRiga), True)
           End If
         Catch ex As Exception
           Status = StatoEnum.Errore
@@ -701,7 +701,7 @@ Namespace Database.Driver
         DL.CommandType = CommandType.Text
         Try
           DL.ExecuteNonQuery()
-          Logger.WriteInfo(testoLog(dispositivo, Risorse.TestiDatabase.ScritturaCampo.FormatWith([var].Name, listval)), True)
+          Logger.WriteInfo(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.ScritturaCampo.FormatWith([var].Name, listval)), True)
         Catch ex As Exception
           Logger.WriteException(testoLog(dispositivo, ex.Message), True)
         End Try
@@ -766,7 +766,7 @@ Namespace Database.Driver
             Status = StatoEnum.Errore
             Logger.WriteError(testoLog(dispositivo, dl.LastError), True)
           Else
-            Logger.WriteTrace(testoLog(dispositivo, Risorse.TestiDatabase.CreataTabella.FormatWith(dispositivo.Name)), True)
+            Logger.WriteTrace(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.CreataTabella.FormatWith(dispositivo.Name)), True)
           End If
         Catch ex As Exception
           Status = StatoEnum.Errore

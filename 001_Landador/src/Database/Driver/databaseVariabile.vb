@@ -122,7 +122,7 @@ Namespace Database.Driver
             If mParent.Target Is Nothing Then
                 RaiseEvent VarChanged(Me, newEvt)
             Else
-                mParent.Target.BeginInvoke(VarChangedEvent, Me, newEvt)
+                mParent.Target.BeginInvoke(VarChangedEvent, New Object() {Me, newEvt})
             End If
         End Sub
 

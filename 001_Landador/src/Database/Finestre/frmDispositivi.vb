@@ -242,9 +242,9 @@ Public Class frmDispositivi
 
         ' The order of these items fixes the indices read by applica and getNewDisp.
         With cmbTriggerMode.Items
-            .Add(Risorse.TestiDatabase.TriggerModeFS)
-            .Add(Risorse.TestiDatabase.TriggerModeFD)
-            .Add(Risorse.TestiDatabase.TriggerModeChange)
+            .Add(Global.Landador.Risorse.TestiDatabase.TriggerModeFS)
+            .Add(Global.Landador.Risorse.TestiDatabase.TriggerModeFD)
+            .Add(Global.Landador.Risorse.TestiDatabase.TriggerModeChange)
         End With
 
         If mNuova Then
