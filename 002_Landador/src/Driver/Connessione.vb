@@ -91,7 +91,7 @@ Namespace Driver
 		' parametri porta COM
 		Private mPortaCOM As Integer = 1
 		Private mBaudRate As Integer = 9600
-		Private mStopBits As StopBitEnum = StopBitEnum.Stop1bits
+		Private mStopBits As StopBitEnum = StopBitEnum.One
 		Private mParity As ParityEnum = ParityEnum.noParity
 		Private mReadIntervalTimeout As Integer = 30
 		Private mDataBits As Integer = 8
@@ -1228,10 +1228,10 @@ Namespace Driver
 				
 				Select Case vars(0).Tipo
 					
-					Case ProtocolArea.Coil
+					Case ProtocolArea.OutputCoil
 						mModbusAp.CoilWriteRequest(CByte(.Indirizzo), indirizzo, CUShort(numElem), _
 							getCoilWriteRequestBool(vars), .UseFC05WriteCoil)
-					Case ProtocolArea.HoldingRegister
+					Case ProtocolArea.OutputRegister
 						mModbusAp.RegisterWriteRequest(CByte(.Indirizzo), indirizzo, CUShort(numElem), _
 							getRegisterWriteRequestBytes(vars), .UseFC06WriteRegister)
 					Case Else
@@ -1377,7 +1377,7 @@ Namespace Driver
 			End If
 			
 			Select Case variabili(0).Tipo
-				Case ProtocolArea.InputRegister, ProtocolArea.HoldingRegister
+				Case ProtocolArea.InputRegister, ProtocolArea.OutputRegister
 					
 					If variabili(0).IsBeginCommand Then
 						lBytesValori.CopyTo(variabili(0).Command.Bytes, 0)
@@ -1576,7 +1576,7 @@ Namespace Driver
 						writeError(variabili(j).Name & ": " & ex.Message)
 					End Try
 					
-				Case ProtocolArea.Input, ProtocolArea.Coil
+				Case ProtocolArea.InputCoil, ProtocolArea.OutputCoil
 					
 					If variabili(0).IsBeginCommand Then
 						lBytesValori.CopyTo(variabili(0).Command.Bytes, 0)

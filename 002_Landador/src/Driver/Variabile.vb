@@ -295,7 +295,7 @@ Namespace Driver
 
 
         <XmlIgnore()>
-        Private Property Value As Object
+        Friend Property Value As Object
             Set(ByVal value As Object)
                 mValore = mScaling.GetScaledValue(value)
             End Set

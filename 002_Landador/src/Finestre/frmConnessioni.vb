@@ -75,7 +75,7 @@ Friend Class frmConnessioni
 #End Region
 
     Private Sub NavigationBar_ButtonHelpClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NavigationBar.ButtonHelpClick
-        If cmbTipoConnessione.SelectedIndex = TipiConnessione.COM_RS485 Then
+        If cmbTipoConnessione.SelectedIndex = TipiConnessione.ConnCOM Then
             mLandadorApplication.HTMLHelp.VisualizzaTopic("ConnessioniR.htm", Nothing)
         Else
             mLandadorApplication.HTMLHelp.VisualizzaTopic("Connessioni.htm", Nothing)
@@ -126,14 +126,14 @@ Friend Class frmConnessioni
 
     Private Sub cmbTipoConnessione_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTipoConnessione.SelectedIndexChanged
         ' True for the serial type: it shows the COM panel and port and hides the Ethernet panel.
-        Dim rs232 As Boolean = CBool(cmbTipoConnessione.SelectedIndex = TipiConnessione.COM_RS485)
+        Dim rs232 As Boolean = CBool(cmbTipoConnessione.SelectedIndex = TipiConnessione.ConnCOM)
         pnlCOM.Visible = rs232
         lblPortaCOM.Visible = rs232
         cmbPortaCOM.Visible = rs232
         pnlEthernet.Visible = Not rs232
         ' SelectedIndex is compared with TipiConnessione values, so the combo items from Config
         ' must be loaded in enum order; fromFrm and toFrm store the index as the type itself.
-        lblReadIntervalTimeout.Visible = rs232 OrElse cmbTipoConnessione.SelectedIndex = TipiConnessione.TCP_IP_Server
+        lblReadIntervalTimeout.Visible = rs232 OrElse cmbTipoConnessione.SelectedIndex = TipiConnessione.ConnComOnTcp
         txtReadIntervalTimeout.Visible = lblReadIntervalTimeout.Visible
     End Sub
 

@@ -221,8 +221,8 @@ exit_sub:
                 tipoDati = CType([Enum].Parse(GetType(Driver.ProtocolDataType), cols(4).Trim()), Driver.ProtocolDataType)
                 ' Coils and input contacts hold single bits, so Bool is the only data type allowed
                 ' for them.
-                If (out.Tipo = Driver.ProtocolArea.InputContacts OrElse out.Tipo = Driver.ProtocolArea.Coils) AndAlso
-                    tipoDati <> Driver.ProtocolDataType.Bool Then
+                If (out.Tipo = Driver.ProtocolArea.InputCoil OrElse out.Tipo = Driver.ProtocolArea.OutputCoil) AndAlso
+                    tipoDati <> Driver.ProtocolDataType.TYPE_BOOLEAN Then
                     errorStr = Resources.TestiComuni.TipoDato & Resources.TestiCommon.ImportErrorNotCompatible
                     Return False
                 End If
@@ -232,8 +232,8 @@ exit_sub:
             End Try
             out.TipoDati = tipoDati
             ' Bit
-            If (out.Tipo = Driver.ProtocolArea.Inputs OrElse out.Tipo = Driver.ProtocolArea.HoldingRegisters) AndAlso
-                tipoDati = Driver.ProtocolDataType.Bool Then
+            If (out.Tipo = Driver.ProtocolArea.InputRegister OrElse out.Tipo = Driver.ProtocolArea.OutputRegister) AndAlso
+                tipoDati = Driver.ProtocolDataType.TYPE_BOOLEAN Then
                 Dim bit As Integer
                 If Integer.TryParse(cols(5).Trim(), bit) Then
                     If bit < 0 Then

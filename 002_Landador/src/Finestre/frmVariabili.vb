@@ -704,7 +704,7 @@ Friend Class frmVariabili
     ''' </summary>
     Private Sub setScaledProperty(ByVal dt As ProtocolDataType)
 
-        If dt = Driver.ProtocolDataType.TYPE_BCD OrElse dt = ProtocolDataType.TYPE_NOT_USED Then
+        If dt = Driver.ProtocolDataType.TYPE_BCD OrElse dt = ProtocolDataType.TYPE_BOOLEAN Then
             ' non permettere la scalatura per BOOL e BCD
             chkScalingEnabled.Checked = False
             chkScalingEnabled.Enabled = False
