@@ -1,8 +1,8 @@
 Namespace Data
 
   ''' <summary>
-  ''' Tipi dei campi di un database. I valori sono gli ID di Definition.ElencoTipoDati e sono gli
-  ''' stessi di Database.Driver.TipoDatiEnum: Variabile.TipoDati è letto come l'uno e come l'altro.
+  ''' Tipi dei campi di un database. I valori sono gli ID di Definition.ElencoTipoDati e quelli di
+  ''' Variabile.TipoDati del modulo Database.
   ''' </summary>
   Public Enum DatabaseDataType
     [BOOLEAN] = 0

@@ -1285,7 +1285,7 @@ Namespace Driver
 				End If
 				
 				' scrittura bit
-				If var.TipoDati = TipoDatoEnum.Bit Then
+				If var.TipoDati = ProtocolDataType.TYPE_BOOLEAN Then
 					
 					If currOffset <> prevOffset Then
 						' Bits in the same register build up in Value, and the register is
@@ -1396,7 +1396,7 @@ Namespace Driver
 								' offset + 1 instead of 4.
 								currOffset = (variabili(j).Indirizzo - ilValori) * 2 'offset in bytes from data start
 								Dim lArray As Byte() 'bytes array with var value
-								If variabili(j).TipoDati = TipoDatoEnum.Ascii Then
+								If variabili(j).TipoDati = ProtocolDataType.TYPE_STRING Then
 									lArray = New Byte(lArrayALunghezza - 1) {}
 									System.Array.Copy(lBytesValori, currOffset, lArray, 0, lArrayALunghezza)
 								Else
@@ -1432,7 +1432,7 @@ Namespace Driver
 								
 								Select Case variabili(j).TipoDati
 									
-									Case TipoDatoEnum.Ascii
+									Case ProtocolDataType.TYPE_STRING
 										
 										Dim s As String = System.Text.Encoding.ASCII.GetString(lArray).Trim(ControlChars.NullChar)
 										If WriteValue OrElse s <> CType(variabili(j).Value, String) Then
@@ -1442,7 +1442,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.Bit
+									Case ProtocolDataType.TYPE_BOOLEAN
 										
 										variabili(j).RegisterValue = BitConverter.ToInt16(lArray, 0)
 										Dim value As Boolean = GetBit(variabili(j).RegisterValue, CType(variabili(j).Bit, Integer))
@@ -1453,7 +1453,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.Int
+									Case ProtocolDataType.TYPE_INT
 										
 										Dim value As Int16 = BitConverter.ToInt16(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Short) Then
@@ -1463,7 +1463,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.UInt
+									Case ProtocolDataType.TYPE_UINT
 										
 										Dim value As UInt16 = BitConverter.ToUInt16(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, UShort) Then
@@ -1473,7 +1473,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.DInt
+									Case ProtocolDataType.TYPE_LONG
 										
 										Dim value As Int32 = BitConverter.ToInt32(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Integer) Then
@@ -1483,7 +1483,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.UDInt
+									Case ProtocolDataType.TYPE_ULONG
 										
 										Dim value As UInt32 = BitConverter.ToUInt32(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, UInteger) Then
@@ -1493,7 +1493,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.ULInt
+									Case ProtocolDataType.TYPE_ULONG64
 										
 										Dim value As UInt64 = BitConverter.ToUInt64(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, ULong) Then
@@ -1503,7 +1503,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.LInt
+									Case ProtocolDataType.TYPE_LONG64
 										
 										Dim value As Int64 = BitConverter.ToInt64(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Long) Then
@@ -1513,7 +1513,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.Real
+									Case ProtocolDataType.TYPE_REAL
 										
 										Dim value As Single = BitConverter.ToSingle(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
@@ -1523,7 +1523,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.SignedMeasure
+									Case ProtocolDataType.TYPE_SMESUREMENT
 										
 										Dim value As Single = Converter.BytesToSignedMesurement(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
@@ -1533,7 +1533,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.UnsignedMeasure
+									Case ProtocolDataType.TYPE_UMESUREMENT
 										
 										Dim value As Single = Converter.BytesToUnsignedMesurement(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
@@ -1543,7 +1543,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 
-									Case TipoDatoEnum.LReal
+									Case ProtocolDataType.TYPE_DOUBLE
 										
 										Dim value As Double = BitConverter.ToDouble(lArray, 0)
 										If WriteValue OrElse value <> CType(variabili(j).Value, Double) Then
@@ -1553,7 +1553,7 @@ Namespace Driver
 											variabili(j).SetLastReadTime()
 										End If
 										
-									Case TipoDatoEnum.BCD
+									Case ProtocolDataType.TYPE_BCD
 										
 										Dim value As Integer = DriverCommon.BCD2Integer(lArray(0), lArray(1))
 										If WriteValue OrElse value <> CType(variabili(j).Value, Integer) Then

@@ -399,7 +399,7 @@ Namespace Database.Driver
 						End If
 						Dim msg As String = String.Empty
 						Select Case var.TipoDati
-							Case TipoDatiEnum.iBool
+							Case Data.DatabaseDataType.BOOLEAN
 								Dim value As Boolean
 								' The column type is cast directly when it matches. Otherwise it
 								' is converted, and if that fails the variable is written back
@@ -423,7 +423,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iByte
+							Case Data.DatabaseDataType.BYTE
 								Dim value As Byte
 								If dt.Columns(ColumnNumber).DataType Is GetType(Byte) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Byte)
@@ -440,7 +440,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iDateTime
+							Case Data.DatabaseDataType.db_datetime
 								Dim value As Date
 								If dt.Columns(ColumnNumber).DataType Is GetType(Date) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Date)
@@ -457,7 +457,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iInt2
+							Case Data.DatabaseDataType.INT16
 								Dim value As Int16
 								If dt.Columns(ColumnNumber).DataType Is GetType(Int16) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Int16)
@@ -474,7 +474,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iInt4
+							Case Data.DatabaseDataType.INT32
 								Dim value As Int32
 								If dt.Columns(ColumnNumber).DataType Is GetType(Int32) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Int32)
@@ -491,7 +491,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iInt8
+							Case Data.DatabaseDataType.INT64
 								Dim value As Int64
 								If dt.Columns(ColumnNumber).DataType Is GetType(Int64) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Int64)
@@ -508,7 +508,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iReal4
+							Case Data.DatabaseDataType.SINGLE
 								Dim value As Single
 								If dt.Columns(ColumnNumber).DataType Is GetType(Single) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Single)
@@ -525,7 +525,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iReal8
+							Case Data.DatabaseDataType.DOUBLE
 								Dim value As Double
 								If dt.Columns(ColumnNumber).DataType Is GetType(Double) Then
 									value = DirectCast(dt.Rows(0)(ColumnNumber), Double)
@@ -542,7 +542,7 @@ Namespace Database.Driver
 									var.Value = value
 									msg = value.ToString()
 								End If
-							Case TipoDatiEnum.iString
+							Case Data.DatabaseDataType.STRING
 								Dim value As String
 								If dt.Columns(ColumnNumber).DataType Is GetType(String) Then
 									' Only a column typed String has surrounding double quotes
