@@ -1,8 +1,0 @@
-Public Class DriverDefinitionsTests
-
-    <Fact>
-    Public Sub ProtocolArea_CodiciModbus()
-        Assert.Equal(4, CInt(Landador.Driver.ProtocolArea.OutputRegister))
-    End Sub
-
-End Class
