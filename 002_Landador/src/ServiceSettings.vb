@@ -19,7 +19,7 @@ Public Class ServiceSettings
   ''' <summary>
   ''' Address of the client channel (NetTcpBinding); it points at this machine unless changed.
   ''' </summary>
-  Public Property ChannelAddress As String = "net.tcp://localhost:8523/Landador/ServiceChannel"
+  Public Property ChannelAddress As String = "net.tcp://127.0.0.1:8523/Landador/ServiceChannel"
 
   Public Sub New()
     MyBase.New()

@@ -2,7 +2,7 @@
 ' program): it connects to the service's channel at the address given on its command line, calls
 ' the operations named there in order and prints every callback it gets.
 '
-'   mono ServiceClient.exe net.tcp://localhost:8523/Landador/ServiceChannel Connect GetSettings
+'   mono ServiceClient.exe net.tcp://127.0.0.1:8523/Landador/ServiceChannel Connect GetSettings
 '        SetSettings=/path/project.mosX StartApplication RefreshApplication StopApplication
 '        SetAppSettings Disconnect
 Imports System.ServiceModel
@@ -47,8 +47,8 @@ Module Program
             Return 2
         End If
         Dim cb As New Callback()
-        Dim factory As New DuplexChannelFactory(Of IServiceChannel)(New InstanceContext(cb), New NetTcpBinding(SecurityMode.None), args(0))
-        Dim channel As IServiceChannel = factory.CreateChannel()
+        Dim factory As New DuplexChannelFactory(Of Communication.IServiceChannel)(New InstanceContext(cb), New NetTcpBinding(SecurityMode.None), args(0))
+        Dim channel As Communication.IServiceChannel = factory.CreateChannel()
         For Each op As String In args.Skip(1)
             Dim nome As String = op.Split("="c)(0)
             Dim argomento As String = If(op.Contains("="), op.Substring(op.IndexOf("="c) + 1), String.Empty)
