@@ -66,9 +66,8 @@ Partial Friend Class LandadorApplication
     ''' </summary>
     Friend Shared ReadOnly Property CartellaDati As String
         Get
-            Dim cartella As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Landador")
-            Directory.CreateDirectory(cartella)
-            Return cartella
+            Directory.CreateDirectory(Configurazione.App.CartellaDati)
+            Return Configurazione.App.CartellaDati
         End Get
     End Property
 
