@@ -149,7 +149,7 @@ Public Class Project
         End Get
     End Property
 
-    Public ReadOnly Property DictionaryVars As Dictionary(Of Modbus.Variable, Mapping.Mapping) Implements ModbusUI.IModbusSlaveProject.DictionaryVars
+    <Xml.Serialization.XmlIgnore()> Public ReadOnly Property DictionaryVars As Dictionary(Of Modbus.Variable, Mapping.Mapping) Implements ModbusUI.IModbusSlaveProject.DictionaryVars
         Get
             Return mMBSlaveDictionaryVars
         End Get

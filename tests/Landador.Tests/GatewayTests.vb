@@ -1,0 +1,120 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Landador.Driver
+Imports Landador.Modbus
+
+''' <summary>
+''' Il gateway: una variabile di campo letta dal dispositivo di prova, mappata su un holding
+''' register di uno slave del progetto, letta e scritta da un master Modbus TCP su 127.0.0.1.
+''' </summary>
+Public Class GatewayTests
+    Implements IClassFixture(Of ModbusDeviceFixture)
+
+    Private ReadOnly mDevice As ModbusDeviceFixture
+
+    Public Sub New(device As ModbusDeviceFixture)
+        mDevice = device
+        Applicazione.Pronta()
+    End Sub
+
+    Private Shared Function portaLibera() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        portaLibera = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+    End Function
+
+    ''' <summary>
+    ''' Un progetto con la connessione al dispositivo di prova (HR 1 del dispositivo, base 1) e uno
+    ''' slave con 10 holding register da 1, su cui la variabile di campo è mappata al registro 3
+    ''' come fa frmModbusMapping.
+    ''' </summary>
+    Private Function progetto(portaSlave As Integer) As Project
+        Dim p As New Project()
+        Dim conn As New Connessione With {.Name = "Conn", .TipoConnessione = TipiConnessione.ConnTCP, .HostRemoto = "127.0.0.1", .PortaRemota = mDevice.TcpPort}
+        p.Connessioni.Add(conn)
+        Dim disp As New Dispositivo With {.Name = "Disp", .Indirizzo = 1, .Attivo = True}
+        conn.Dispositivi.Add(disp)
+        Dim v As New Variabile With {.Name = "Livello", .Tipo = ProtocolArea.OutputRegister, .Indirizzo = 2, .Datatype = ProtocolDataType.TYPE_INT, .Attivo = True}
+        disp.Variabili.Add(v)
+        Dim slave As New ModbusSlave With {.Name = "Slave1", .Port = portaSlave}
+        Dim area As New MemoryArea With {.Name = "Area1", .AreaType = MemoryAreaType.HoldingRegisters, .StartAddress = 1, .Size = 10}
+        slave.MemoryAreas.Add(area)
+        p.Slaves.Add(slave)
+        Dim mv As New Variable With {.Name = "0", .AddressBase1 = 3, .DataType = ModbusSlaveDataType.TYPE_INT}
+        area.Variables.Add(mv)
+        Dim m As New Landador.Mapping.Mapping(New Landador.Mapping.ModbusMap(v), New Landador.Mapping.ModbusSlaveMap(mv))
+        p.Mappings.Add(m)
+        p.DictionaryVars.Add(mv, m)
+        Return p
+    End Function
+
+    Private Shared Function richiesta(stream As NetworkStream, ParamArray pdu As Byte()) As Byte()
+        Dim frame(pdu.Length + 6) As Byte
+        frame(5) = CByte(pdu.Length + 1)
+        frame(6) = 1
+        Array.Copy(pdu, 0, frame, 7, pdu.Length)
+        stream.Write(frame, 0, frame.Length)
+        Dim header = leggi(stream, 7)
+        Return leggi(stream, header(5) - 1)
+    End Function
+
+    Private Shared Function leggi(stream As NetworkStream, n As Integer) As Byte()
+        Dim b(n - 1) As Byte
+        Dim letti = 0
+        While letti < n
+            Dim r = stream.Read(b, letti, n - letti)
+            If r = 0 Then Throw New EndOfStreamException()
+            letti += r
+        End While
+        Return b
+    End Function
+
+    Private Shared Function attendi(condizione As Func(Of Boolean)) As Boolean
+        Dim limite = Now.AddSeconds(8)
+        While Not condizione() AndAlso Now < limite
+            Threading.Thread.Sleep(50)
+        End While
+        Return condizione()
+    End Function
+
+    <Fact>
+    Public Sub Master_LeggeIlCampoDalloSlave_LaSuaScritturaArrivaAlDispositivo()
+        ModbusDevice.ModbusDevice.HoldingRegisters(1) = 4321
+        Dim porta = portaLibera()
+        Using p = progetto(porta)
+            p.ConnectAll()
+            Try
+                Using master As New TcpClient("127.0.0.1", porta)
+                    Dim s = master.GetStream()
+                    s.ReadTimeout = 5000
+                    Assert.True(attendi(Function() richiesta(s, 3, 0, 2, 0, 1).SequenceEqual(New Byte() {3, 2, &H10, &HE1})), "valore del campo nello slave")
+                    Assert.Equal(New Byte() {6, 0, 2, &H1, &H2C}, richiesta(s, 6, 0, 2, &H1, &H2C))
+                    Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(1) = 300), "scrittura del master nel dispositivo")
+                    ' Fuori dall'area (registri 10-11 in base 0): eccezione 02.
+                    Assert.Equal(New Byte() {&H83, 2}, richiesta(s, 3, 0, 9, 0, 2))
+                End Using
+            Finally
+                p.DisconnectAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Mappature_SalvateERicaricate()
+        Dim nomeFile = Path.Combine(Path.GetTempPath(), "landador-" & System.Guid.NewGuid().ToString("N") & ".mosX")
+        progetto(1502).Save(nomeFile)
+        Using p = Project.Restore(nomeFile)
+            Dim m = p.Mappings.Single()
+            Assert.Equal({"Conn", "Disp", "Livello"}, m.ParametersMap1)
+            Assert.Equal({"Slave1", "Area1", "0"}, m.ParametersMap2)
+            Dim mv = p.Slaves("Slave1").MemoryAreas("Area1").Variables("0")
+            Assert.Same(m, p.DictionaryVars(mv))
+            Assert.Same(m.Map2, m.Map1.MappedVar)
+            Assert.Equal(3, mv.AddressBase1)
+        End Using
+        File.Delete(nomeFile)
+    End Sub
+
+End Class
