@@ -219,9 +219,10 @@ Public Class ModnetControl
         For Each r As C1.Win.C1FlexGrid.Row In Me.grd.Rows.Selected
             selectedVar.Add(DirectCast(r.DataSource, Driver.Variabile))
         Next
-        Me.DoDragDrop(selectedVar, DragDropEffects.Move)
-        ' DoDragDrop returns only when the drop ends, so the flag is cleared after the whole drag.
+        ' Cleared before the drag: under Mono the drag loop still delivers MouseMove and MouseUp
+        ' to the grid, which would start a second drag or reset the selection.
         mCheckingDrag = False
+        Me.DoDragDrop(selectedVar, DragDropEffects.Move)
 
     End Sub
     Private Sub grd_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles grd.MouseUp
