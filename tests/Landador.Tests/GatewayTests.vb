@@ -9,14 +9,18 @@ Imports Landador.Modbus
 ''' register di uno slave del progetto, letta e scritta da un master Modbus TCP su 127.0.0.1.
 ''' </summary>
 Public Class GatewayTests
-    Implements IClassFixture(Of ModbusDeviceFixture)
 
-    Private ReadOnly mDevice As ModbusDeviceFixture
+    ''' <summary>Il dispositivo di prova (in processo), solo su TCP, avviato una volta.</summary>
+    Private Shared ReadOnly mPortaDispositivo As Integer = avviaDispositivo()
 
-    Public Sub New(device As ModbusDeviceFixture)
-        mDevice = device
+    Public Sub New()
         Applicazione.Pronta()
     End Sub
+
+    Private Shared Function avviaDispositivo() As Integer
+        avviaDispositivo = portaLibera()
+        ModbusDevice.ModbusDevice.Start({"unit=1", $"tcp={avviaDispositivo}"})
+    End Function
 
     Private Shared Function portaLibera() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
@@ -26,13 +30,13 @@ Public Class GatewayTests
     End Function
 
     ''' <summary>
-    ''' Un progetto con la connessione al dispositivo di prova (HR 1 del dispositivo, base 1) e uno
+    ''' Un progetto con la connessione al dispositivo di prova (il suo holding register 2, base 1) e uno
     ''' slave con 10 holding register da 1, su cui la variabile di campo è mappata al registro 3
     ''' come fa frmModbusMapping.
     ''' </summary>
     Private Function progetto(portaSlave As Integer) As Project
         Dim p As New Project()
-        Dim conn As New Connessione With {.Name = "Conn", .TipoConnessione = TipiConnessione.ConnTCP, .HostRemoto = "127.0.0.1", .PortaRemota = mDevice.TcpPort}
+        Dim conn As New Connessione With {.Name = "Conn", .TipoConnessione = TipiConnessione.ConnTCP, .HostRemoto = "127.0.0.1", .PortaRemota = mPortaDispositivo}
         p.Connessioni.Add(conn)
         Dim disp As New Dispositivo With {.Name = "Disp", .Indirizzo = 1, .Attivo = True}
         conn.Dispositivi.Add(disp)
