@@ -143,7 +143,7 @@ Friend Module Base32
             ' Expects 4-character groups joined by "-", e.g. 9 characters → 8; any other shape
             ' returns an empty string, and Nothing stays Nothing.
             If ((str.Length + 1) Mod 5) = 0 Then
-                Dim len As Integer = ((str.Length + 1) \ 5 * 4)
+                Dim len As Integer = ((str.Length + 1) \ 5) * 4
                 Dim s As String = String.Join(String.Empty, str.Split("-"c))
                 If s.Length = len Then Return s
             End If

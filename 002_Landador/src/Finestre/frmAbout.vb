@@ -7,9 +7,9 @@ Namespace Finestre
         Inherits Form
 
         Private ReadOnly picLogo As New PictureBox With {.Dock = DockStyle.Left, .Width = 110, .SizeMode = PictureBoxSizeMode.CenterImage}
-        Private ReadOnly lblTesti As New Label With {.Dock = DockStyle.Top, .Height = 120, .Padding = New Padding(6)}
-        Private ReadOnly lnkWeb As New LinkLabel With {.Dock = DockStyle.Top, .Padding = New Padding(6, 0, 0, 0)}
-        Private ReadOnly lnkEmail As New LinkLabel With {.Dock = DockStyle.Top, .Padding = New Padding(6, 0, 0, 0)}
+        Private ReadOnly lblTesti As New Label With {.Dock = DockStyle.Top, .Height = 80, .Padding = New Padding(6)}
+        Private ReadOnly lnkWeb As New LinkLabel With {.Dock = DockStyle.Top}
+        Private ReadOnly lnkEmail As New LinkLabel With {.Dock = DockStyle.Top}
         Private ReadOnly txtLicenza As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical}
 
         Public Sub New()
@@ -24,6 +24,7 @@ Namespace Finestre
             destra.Controls.AddRange({txtLicenza, lnkEmail, lnkWeb, lblTesti})
             Controls.AddRange({destra, picLogo, btnOK})
             AcceptButton = btnOK
+            ActiveControl = btnOK
             AddHandler lnkWeb.LinkClicked, Sub() apri(Web)
             AddHandler lnkEmail.LinkClicked, Sub() apri("mailto:" & Email)
         End Sub
@@ -46,7 +47,7 @@ Namespace Finestre
 
         Public Sub ShowAbout(ByVal owner As IWin32Window)
             picLogo.Image = LogoImage
-            lblTesti.Text = String.Join(Environment.NewLine, {ApplicationName, MLS.Versione & " " & Version,
+            lblTesti.Text = String.Join(Environment.NewLine, {ApplicationName, Version,
                                         If(ByLandador, "by ", String.Empty) & Company, Copyright})
             lnkWeb.Text = Web
             lnkEmail.Text = Email
@@ -58,7 +59,11 @@ Namespace Finestre
 
         Private Sub apri(ByVal indirizzo As String)
             Try
-                Process.Start(indirizzo)
+                If Environment.OSVersion.Platform = PlatformID.Unix Then
+                    Process.Start("xdg-open", """" & indirizzo & """")
+                Else
+                    Process.Start(indirizzo)
+                End If
             Catch ex As Exception
                 MessageBox.Show(Me, ex.Message, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try

@@ -263,6 +263,7 @@ Partial Friend Class frmMain
             Email, _
             mLandadorApplication.HelpPrefix _
          ) = DialogResult.OK Then
+            mLandadorApplication.Setting.SettingsLog = mLandadorApplication.Logger.Impostazioni
             mLandadorApplication.Setting.Save()
         End If
     End Sub

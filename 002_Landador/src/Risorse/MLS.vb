@@ -85,12 +85,6 @@ Friend Class MLS
         End Get
     End Property
 
-    Friend Shared ReadOnly Property Versione() As String
-        Get
-            Return ResourceManager.GetString("Versione", resourceCulture)
-        End Get
-    End Property
-
     Friend Shared ReadOnly Property VerificaAggiornamenti() As String
         Get
             Return ResourceManager.GetString("VerificaAggiornamenti", resourceCulture)

@@ -58,6 +58,9 @@ Namespace Utils
             End Get
             Set(value As CultureInfo)
                 Thread.CurrentThread.CurrentUICulture = value
+                ' Anche come predefinita: impostata dentro un metodo Async, la cultura del thread
+                ' torna quella di prima al primo Await.
+                CultureInfo.DefaultThreadCurrentUICulture = value
                 Dim vivi As New List(Of CultureManager)
                 SyncLock mIstanze
                     mIstanze.RemoveAll(Function(w) Not w.TryGetTarget(Nothing))
