@@ -7,8 +7,13 @@ Namespace Data.Layer
   Public Class MySqlDataLayer
     Inherits DataLayer
 
+    ''' <summary>
+    ''' AutoEnlist off: after WCF calls under Mono an enlisting connection was seen running inside an
+    ''' XA transaction, where CREATE TABLE is refused.
+    ''' </summary>
     Public Sub New(ByVal connectionString As String)
-      MyBase.New(DatabaseTypes.MySql, connectionString, New MySqlConnector.MySqlConnection())
+      MyBase.New(DatabaseTypes.MySql, New MySqlConnector.MySqlConnectionStringBuilder(connectionString) With {.AutoEnlist = False}.ConnectionString,
+                 New MySqlConnector.MySqlConnection())
     End Sub
 
     Protected Overrides ReadOnly Property IdentifierDelimiters As String
