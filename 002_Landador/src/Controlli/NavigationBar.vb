@@ -40,15 +40,15 @@ Namespace Controlli
 #Region " Costruttore "
         Public Sub New()
             Dim en As Boolean = Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "en"
-            btnOK = nuovoBottone("OK", 75)
-            btnCancel = nuovoBottone(If(en, "Cancel", "Annulla"), 75)
+            btnOK = nuovoBottone("OK", 70)
+            btnCancel = nuovoBottone(If(en, "Cancel", "Annulla"), 70)
             btnCancel.DialogResult = DialogResult.Cancel
-            btnApply = nuovoBottone(If(en, "Apply", "Applica"), 75)
-            btnHelp = nuovoBottone(If(en, "Help", "Aiuto"), 75)
-            btnFirst = nuovoBottone("|<", 32)
-            btnPrevious = nuovoBottone("<", 32)
-            btnNext = nuovoBottone(">", 32)
-            btnLast = nuovoBottone(">|", 32)
+            btnApply = nuovoBottone(If(en, "Apply", "Applica"), 70)
+            btnHelp = nuovoBottone(If(en, "Help", "Aiuto"), 70)
+            btnFirst = nuovoBottone("|<", 26)
+            btnPrevious = nuovoBottone("<", 26)
+            btnNext = nuovoBottone(">", 26)
+            btnLast = nuovoBottone(">|", 26)
 
             pnlNav = New FlowLayoutPanel With {.Dock = DockStyle.Left, .AutoSize = True, .WrapContents = False}
             pnlNav.Controls.AddRange(New Control() {btnFirst, btnPrevious, btnNext, btnLast})

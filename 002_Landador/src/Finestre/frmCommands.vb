@@ -203,6 +203,8 @@ Friend Class frmCommands
                 mTabellaTipi.AddID_NomeRow(riga.IDArea, riga.ElencoAreaRow.Nome)
             End If
         Next
+        ' Mono leaves the bound combo unselected when rows reach its empty table afterwards.
+        Me.cmbTipo.SelectedIndex = 0
 
         ' While the driver runs, the dialog is read-only and only navigation remains.
         If mLandadorApplication.DriverAvviato Then

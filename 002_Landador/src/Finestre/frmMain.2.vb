@@ -246,6 +246,8 @@ Partial Friend Class frmMain
         opzioni.ShowDialog(Me)
         ' for update time in list.
         updateDateTimeFormat()
+        ' Addresses in the grids take the new hex and zero-based options at once.
+        AggiornaGrids()
     End Sub
     Private Sub msStrumentiOpzioniDebug_Click(ByVal sender As Object, ByVal e As EventArgs) Handles msStrumentiOpzioniDebug.Click
         Dim Debug, Trace, Log, Counter, Report, Email As Boolean

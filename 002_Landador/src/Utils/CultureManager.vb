@@ -58,6 +58,8 @@ Namespace Utils
             End Get
             Set(value As CultureInfo)
                 Thread.CurrentThread.CurrentUICulture = value
+                ' Anche come predefinita: un Async Sub (frm_Load) ripristina all'uscita la cultura del thread.
+                CultureInfo.DefaultThreadCurrentUICulture = value
                 Dim vivi As New List(Of CultureManager)
                 SyncLock mIstanze
                     mIstanze.RemoveAll(Function(w) Not w.TryGetTarget(Nothing))
