@@ -159,14 +159,15 @@ Friend Class frmDispositivi
     Private Sub cancella()
         txtNome.Text = String.Empty
         txtDescrizione.Text = String.Empty
-        txtIndirizzo.Text = "0"
+        ' SetValue, because Mono's NumericUpDown does not read a Text set in code back into Value.
+        txtIndirizzo.SetValue(0)
         cmbMaxRetries.SelectedItem = "3"
-        txtTimeout.Text = "1000"
-        txtWatchTime.Text = "30"
-        txtMaxByteData.Text = "32"
+        txtTimeout.SetValue(1000)
+        txtWatchTime.SetValue(30)
+        txtMaxByteData.SetValue(32)
         chkAttivo.Checked = True
         chkEnableRefreshTime.Checked = False
-        txtRefreshTime.Text = "1000"
+        txtRefreshTime.SetValue(1000)
         chkUseFC05WriteCoil.Checked = False
         chkUseFC06WriteRegister.Checked = False
     End Sub
