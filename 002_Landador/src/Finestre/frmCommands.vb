@@ -38,6 +38,8 @@ Friend Class frmCommands
         '
         MyBase.New()
         InitializeComponent()
+        ' The designer's unused OleDb commands: Mono's OleDb throws from their finalizer.
+        GC.SuppressFinalize(OleDbCommand1) : GC.SuppressFinalize(OleDbCommand2)
 
         mLandadorApplication = ma
         mNodoDispositivo = disp

@@ -180,7 +180,7 @@ Friend Class frmDispositivi
             ' Rounds down to an even byte count, e.g. 33 → 32. Writing it back to the control
             ' raises ValueChanged, which marks the form modified again, so applica must call
             ' modifica(False) after this.
-            txtMaxByteData.Value = CInt(txtMaxByteData.Value) \ 2 * 2
+            txtMaxByteData.Value = (CInt(txtMaxByteData.Value) \ 2) * 2
             .MaxByteData = txtMaxByteData.Value
             .Description = txtDescrizione.Text
             .Attivo = chkAttivo.Checked
