@@ -303,6 +303,14 @@ Public Class DialogsTests
         Assert.Equal({"Linea"}, app.Progetto.Connessioni.Select(Function(c) c.Name).ToArray)
         Assert.Empty(app.Progetto.Mappings)
         Assert.Empty(area.Variables)
+        ' Un dispositivo scelto nella sua griglia: si elimina quello cliccato.
+        f.AddDispositivo(app.Progetto.Connessioni(0), New Dispositivo With {.Name = "Valvola"})
+        f.TabControl.SelectedTab = f.tpDispositivi
+        nodo(f, "Linea", "Pompa")
+        f.grdDisp.Focus()
+        f.grdDisp.Row = 2
+        f.msEditElimina.PerformClick()
+        Assert.Equal({"Pompa"}, app.Progetto.Connessioni(0).Dispositivi.Select(Function(d) d.Name).ToArray)
     End Sub
 #End Region
 

@@ -499,7 +499,7 @@ exit_sub:
                         Dim sel As C1.Win.C1FlexGrid.CellRange = grdDisp.Selection
                         If sel.IsValid Then
                             Dim conn As Driver.Connessione = _
-                                CType(grdConnessioni.Rows(sel.TopRow).DataSource, Driver.Connessione)
+                                CType(grdDisp.Rows(sel.TopRow).DataSource, Driver.Dispositivo).Connessione
                             GetNodoConnessione(conn)
                             For row As Integer = sel.BottomRow To sel.TopRow Step -1
                                 eliminaDispositivo(GetNodoDispositivo(CType(grdDisp.Rows(row).DataSource, Driver.Dispositivo)))

@@ -22,6 +22,7 @@ Namespace C1.Win.C1FlexGrid
         Private mProps As PropertyDescriptorCollection
 
         Private mRow As Integer = -1
+        Private mElementoCorrente As Object
         Private mCol As Integer = -1
         Private mRowSel As Integer = -1
         Private mColSel As Integer = -1
@@ -426,6 +427,12 @@ Namespace C1.Win.C1FlexGrid
             Else
                 FineModifica(False)
                 AllineaRighe()
+                ' A reset, also through an empty list (a BindingSource rebound to the same list),
+                ' keeps the current item selected.
+                Dim i As Integer = If(mLista Is Nothing OrElse mElementoCorrente Is Nothing, -1, mLista.IndexOf(mElementoCorrente))
+                If e.ListChangedType = ListChangedType.Reset AndAlso i >= 0 AndAlso GetItem(mRow) IsNot mElementoCorrente Then
+                    Seleziona(i + mRows.Fixed, mCol, i + mRows.Fixed, mColSel, False)
+                End If
             End If
         End Sub
 
@@ -482,6 +489,7 @@ Namespace C1.Win.C1FlexGrid
             mCol = col
             mRowSel = rowSel
             mColSel = colSel
+            mElementoCorrente = GetItem(row)
             MostraCella(rowSel, colSel)
             Invalidate()
             If cambiata Then SelezioneCambiata()
