@@ -38,6 +38,8 @@ Friend Class frmCommands
         '
         MyBase.New()
         InitializeComponent()
+        ' The designer's unused OleDb commands: Mono's OleDb throws from their finalizer.
+        GC.SuppressFinalize(OleDbCommand1) : GC.SuppressFinalize(OleDbCommand2)
 
         mLandadorApplication = ma
         mNodoDispositivo = disp
@@ -203,6 +205,8 @@ Friend Class frmCommands
                 mTabellaTipi.AddID_NomeRow(riga.IDArea, riga.ElencoAreaRow.Nome)
             End If
         Next
+        ' Mono leaves the bound combo unselected when rows reach its empty table afterwards.
+        Me.cmbTipo.SelectedIndex = 0
 
         ' While the driver runs, the dialog is read-only and only navigation remains.
         If mLandadorApplication.DriverAvviato Then
