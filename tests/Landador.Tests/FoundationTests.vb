@@ -10,19 +10,22 @@ Public Class FoundationTests
     End Function
 
     <Fact>
-    Public Sub ServiceSettings_SalvatoERipristinato()
-        Dim file As String = Path.Combine(FileTemp(), "ServiceSettings.xml")
-        Dim s As New Landador.ServiceSettings(file) With {
-            .ProjectFile = "impianto.mosX", .Language = Landador.Languages.ITALIAN, .StartAppOnStart = False,
-            .SettingsServiceLog = New ImpostazioniLog With {.Trace = False}}
+    Public Sub Settings_SalvatoERipristinato()
+        Dim file As String = Path.Combine(FileTemp(), "Impostazioni.xml")
+        Dim s As New Landador.Settings(file) With {
+            .Language = Landador.Languages.ITALIAN, .Avviato = True, .CaricaUltimaConf = True, .AvviaRidotto = True,
+            .SettingsLog = New ImpostazioniLog With {.Trace = False}}
+        s.FileRecenti.Add("impianto.mosX")
+        s.DateTimeFormat.Index = 2
         s.Save()
 
-        Dim r = Landador.ServiceSettings.Restore(file)
+        Dim r = Landador.Settings.Restore(file)
         Assert.Equal(file, r.File)
-        Assert.Equal("impianto.mosX", r.ProjectFile)
+        Assert.Equal({"impianto.mosX"}, r.FileRecenti)
         Assert.Equal(Landador.Languages.ITALIAN, r.Language)
-        Assert.False(r.StartAppOnStart)
-        Assert.False(r.SettingsServiceLog.Trace)
+        Assert.True(r.Avviato AndAlso r.CaricaUltimaConf AndAlso r.AvviaRidotto)
+        Assert.Equal(2, r.DateTimeFormat.Index)
+        Assert.False(r.SettingsLog.Trace)
     End Sub
 
     <Fact>
