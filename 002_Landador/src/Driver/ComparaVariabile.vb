@@ -49,9 +49,9 @@ Namespace Driver
     ''' </summary>
     Public Sub OrdinaPer(ByVal tipoOrd As TipoComparazione)
       ' Key never flips direction and is always applied ascending. The history only shifts when
-      ' the first earlier column is not already Key.
+      ' Key is not already the current column.
       If tipoOrd = TipoComparazione.Key Then
-        If mTipoOrdinamentoPrecedente <> TipoComparazione.Key Then
+        If mTipoOrdinamento <> TipoComparazione.Key Then
           mTipoOrdinamentoPrecedente2 = mTipoOrdinamentoPrecedente
           mAscendentePrecedente2 = mAscendentePrecedente
           mTipoOrdinamentoPrecedente = mTipoOrdinamento

@@ -1189,7 +1189,9 @@ Namespace Driver
 			mChannelPh.SetTimeout(var.Dispositivo.Timeout)
 			
 			Dim indirizzo As Integer
-			If var.IsCommand Then
+			' A read-modify-write of a single-variable command write reads the variable's own
+			' register, the one writeRequest writes.
+			If var.IsCommand AndAlso Not (var.Scrivi AndAlso var.Command.SingleVarWrite) Then
 				indirizzo = var.Command.Indirizzo
 			Else
 				indirizzo = var.Indirizzo
@@ -1337,7 +1339,7 @@ Namespace Driver
 				Dim var As Variabile = vars(i)
 				var.InScrittura = True
 				
-				If var.IsBeginCommand Then
+				If var.IsBeginCommand AndAlso Not var.Command.SingleVarWrite Then
 					var.Command.Bytes.CopyTo(arBytesDaTrasmettere, 0)
 				End If
 				
