@@ -291,4 +291,34 @@ Public Class DriverTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Risposte di un'altra unità con un'altra funzione: alla seconda la linea si riconnette e il
+    ''' frame è scartato (prima lo si elaborava dopo lo smontaggio e il processo cadeva).
+    ''' </summary>
+    <Fact>
+    Public Sub RispostaDaAltraUnita_RiconnetteSenzaElaborarla()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                     Do
+                                         Dim s = listener.AcceptSocket(), b(259) As Byte
+                                         Do While s.Receive(b) > 0
+                                             s.Send({b(0), b(1), 0, 0, 0, 5, CByte(b(6) + 1), 4, 2, 0, 42})
+                                         Loop
+                                     Loop
+                                 End Sub)
+        Dim p As New Project
+        Dim c = connessione(p, TipiConnessione.ConnTCP, CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim v = variabile(dispositivo(c), 4, 1, ProtocolDataType.TYPE_INT)
+        p.ConnectAll()
+        Try
+            Threading.Thread.Sleep(1500)
+            Assert.Equal(StatoEnum.Connesso, c.Status)
+            Assert.NotEqual(StatoEnum.Connesso, v.Status)
+        Finally
+            p.DisconnectAll()
+            listener.Stop()
+        End Try
+    End Sub
+
 End Class

@@ -93,13 +93,14 @@ Namespace Driver
         Private Sub dataReceived(ByVal sender As Object, ByVal e As Landador.DriverIO.DataEventArgs)
             ' Static keeps its value per instance across calls. The first reply from another slave
             ' is ignored and Receive is called again; a second consecutive one is reported as
-            ' BAD_SLAVE_ADDRESS.
+            ' BAD_SLAVE_ADDRESS and dropped.
             Static bErrorAlreadySent As Boolean = False
             ' Verifico lo Slave Address
             If e.Bytes(0) <> mSlaveAddress Then
                 If bErrorAlreadySent Then
                     bErrorAlreadySent = False
                     OnError(BAD_SLAVE_ADDRESS)
+                    Exit Sub
                 Else
                     bErrorAlreadySent = True
                     mDataLink.Receive()
