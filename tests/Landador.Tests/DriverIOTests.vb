@@ -8,7 +8,7 @@ Imports Landador.DriverIO
 Public Class ModbusDeviceFixture
     Implements IDisposable
 
-    Public ReadOnly TcpPort As Integer = freePort(), RtuTcpPort As Integer = freePort()
+    Public ReadOnly TcpPort As Integer = freePort(), RtuTcpPort As Integer = freePort(), UdpPort As Integer = freePort()
     Public ReadOnly PtyA As String = $"/tmp/landador-{Process.GetCurrentProcess().Id}-ttyA"
     Private ReadOnly mSocat As Process
 
@@ -21,7 +21,7 @@ Public Class ModbusDeviceFixture
             If IO.File.Exists(PtyA) AndAlso IO.File.Exists(ptyB) Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        ModbusDevice.ModbusDevice.Start({"unit=1", $"tcp={TcpPort}", $"rtutcp={RtuTcpPort}", $"serial={ptyB}", "hr:0=1234", "hr:1=5678"})
+        ModbusDevice.ModbusDevice.Start({"unit=1", $"tcp={TcpPort}", $"rtutcp={RtuTcpPort}", $"udp={UdpPort}", $"serial={ptyB}", "hr:0=1234", "hr:1=5678"})
     End Sub
 
     Private Shared Function freePort() As Integer
@@ -36,8 +36,13 @@ Public Class ModbusDeviceFixture
     End Sub
 End Class
 
+<CollectionDefinition("ModbusDevice")>
+Public Class ModbusDeviceCollection
+    Implements ICollectionFixture(Of ModbusDeviceFixture)
+End Class
+
+<Collection("ModbusDevice")>
 Public Class DriverIOTests
-    Implements IClassFixture(Of ModbusDeviceFixture)
 
     Private ReadOnly mDevice As ModbusDeviceFixture
 

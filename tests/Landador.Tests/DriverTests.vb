@@ -5,8 +5,8 @@ Imports Dev = ModbusDevice.ModbusDevice
 ''' Il driver Modbus master per intero (Project → Connessione → Dispositivo → Variabile, ConnectAll)
 ''' contro il dispositivo di prova in processo.
 ''' </summary>
+<Collection("ModbusDevice")>
 Public Class DriverTests
-    Implements IClassFixture(Of ModbusDeviceFixture)
 
     Private ReadOnly mDevice As ModbusDeviceFixture
 
@@ -157,18 +157,20 @@ Public Class DriverTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub RtuSuTcp_LeggeEScrive()
+    <Theory>
+    <InlineData(TipiConnessione.ConnComOnTcp)>
+    <InlineData(TipiConnessione.ConnUDP)>
+    Public Sub RtuSuTcpEUdp_LeggonoEScrivono(tipo As TipiConnessione)
         Dev.HoldingRegisters(150) = 7 : Dev.HoldingRegisters(151) = 0
         Dim p As New Project
-        Dim d = dispositivo(connessione(p, TipiConnessione.ConnComOnTcp, mDevice.RtuTcpPort))
+        Dim d = dispositivo(connessione(p, tipo, If(tipo = TipiConnessione.ConnUDP, mDevice.UdpPort, mDevice.RtuTcpPort)))
         Dim letta = variabile(d, 4, 151, ProtocolDataType.TYPE_UINT)
         Dim scritta = variabile(d, 4, 152, ProtocolDataType.TYPE_UINT)
         p.ConnectAll()
         Try
             Assert.True(attendi(Function() letta.Status = StatoEnum.Connesso AndAlso letta.Value.Equals(7US)))
-            scritta.WriteValue(CObj(999))
-            Assert.True(attendi(Function() Dev.HoldingRegisters(151) = 999))
+            scritta.WriteValue(CObj(999 + tipo))
+            Assert.True(attendi(Function() Dev.HoldingRegisters(151) = 999 + tipo))
         Finally
             p.DisconnectAll()
         End Try
