@@ -129,7 +129,7 @@ Public Class DriverTests
         Dim watch = Stopwatch.StartNew()
         p.ConnectAll()
         Try
-            Assert.True(attendi(Function() Not d.Online))
+            Assert.True(attendi(Function() Not d.Online AndAlso d.CounterReadErrors > 0))
             Assert.InRange(watch.ElapsedMilliseconds, 800, 3000)
             Assert.Equal(3UI, d.CounterReadRequests)
             Assert.Equal(1UI, d.CounterReadErrors)
