@@ -228,12 +228,16 @@ Public Class DriverTests
         ' nessuno ascolta sulla porta 1
         Dim d = dispositivo(connessione(p, TipiConnessione.ConnTCP, 1))
         Dim v = variabile(d, 4, 171, ProtocolDataType.TYPE_INT)
+        Dim ingresso = variabile(d, 3, 171, ProtocolDataType.TYPE_REAL)
         p.ConnectAll(True)
         Try
             Assert.Equal(StatoEnum.Connesso, p.Connessioni(0).Status)
             Assert.Equal(StatoEnum.Connesso, v.Status)
             Assert.True(v.WriteValue(CObj(77)))
             Assert.Equal(77S, v.Value)
+            ' anche un'area di sola lettura, come consente la griglia in simulazione
+            Assert.True(ingresso.WriteValue(CObj(2.5F)))
+            Assert.Equal(2.5F, ingresso.Value)
             Threading.Thread.Sleep(300)
             Assert.Equal(5US, Dev.HoldingRegisters(170))
         Finally

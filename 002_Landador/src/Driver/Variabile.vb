@@ -363,7 +363,8 @@ Namespace Driver
             Dim cause As String = String.Empty
             Dim scritturaScalata As Object = Nothing
 
-            If Not IsWritable Then
+            ' In simulation every area takes a value, as the variables grid offers.
+            If Not IsWritable AndAlso Not Me.Dispositivo.Connessione.IsSimulation Then
                 cause = Risorse.TestiApp.VaribileNonScrivibile.FormatWith(Name)
             End If
 
