@@ -33,6 +33,10 @@ Public Class ModbusDeviceFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mSocat.Kill()
+        ' ucciso, socat non toglie i suoi link
+        mSocat.WaitForExit()
+        IO.File.Delete(PtyA)
+        IO.File.Delete(PtyA.Replace("ttyA", "ttyB"))
     End Sub
 End Class
 
