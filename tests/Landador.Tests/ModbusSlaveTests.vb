@@ -79,7 +79,7 @@ Public Class ModbusSlaveTests
         Dim scritti As New List(Of Object)
         For Each v In {intero, reale, bit}
             mArea.Variables.Add(v)
-            AddHandler v.Written, Sub(s, e) scritti.Add(CType(s, Variable).Value)
+            AddHandler v.Written, Sub(s, e) scritti.Add(e.Value)
         Next
         Assert.Equal(New Byte() {6, 0, 0, &HFF, &HFE}, richiesta(6, 0, 0, &HFF, &HFE))
         ' 2.5F = &H40200000, parola alta per prima; il registro 8 ha il bit 3 acceso.

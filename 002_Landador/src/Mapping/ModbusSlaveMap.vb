@@ -64,9 +64,9 @@ Public Class ModbusSlaveMap
     Return v.ToString()
   End Function
 
-  Private Sub mItem_Written(sender As Object, e As EventArgs) Handles mItem.Written
+  Private Sub mItem_Written(sender As Object, e As Modbus.WrittenEventArgs) Handles mItem.Written
     ' La scrittura del master va alla variabile di campo (ModbusMap.Write → Variabile.WriteValue).
-    MyBase.MappedVar?.Write(mItem.Value)
+    MyBase.MappedVar?.Write(e.Value)
   End Sub
 End Class
 End Namespace

@@ -91,16 +91,21 @@ Namespace Modbus
         ''' tocca almeno un elemento solleva <see cref="Variable.Written"/>.
         ''' </summary>
         Friend Sub Scrivi(offset As Integer, valori As UShort(), daMaster As Boolean)
+            Dim scritte As New List(Of KeyValuePair(Of Variable, Object))
             SyncLock SyncRoot
                 If offset < 0 OrElse offset + valori.Length > mData.Length Then Exit Sub
                 Array.Copy(valori, 0, mData, offset, valori.Length)
+                If daMaster = False Then Exit Sub
+                ' I valori del master si prendono qui: fuori dal lock il campo può già averli riscritti.
+                For Each var As Variable In mVariables.ToArray()
+                    Dim varOffset = var.AddressBase1 - StartAddress
+                    If varOffset < offset + valori.Length AndAlso varOffset + var.Elements > offset Then
+                        scritte.Add(New KeyValuePair(Of Variable, Object)(var, var.Value))
+                    End If
+                Next
             End SyncLock
-            If daMaster = False Then Exit Sub
-            For Each var As Variable In mVariables.ToArray()
-                Dim varOffset = var.AddressBase1 - StartAddress
-                If varOffset < offset + valori.Length AndAlso varOffset + var.Elements > offset Then
-                    var.OnWritten()
-                End If
+            For Each s In scritte
+                s.Key.OnWritten(s.Value)
             Next
         End Sub
 

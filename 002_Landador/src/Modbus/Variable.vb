@@ -13,9 +13,10 @@ Namespace Modbus
 
         ''' <summary>
         ''' Un master ha scritto (FC5, 6, 15, 16) almeno un elemento della variabile. Sollevato sul
-        ''' thread del client; il nuovo valore è in <see cref="Value"/>.
+        ''' thread del client; il valore scritto dal master è in e.Value (<see cref="Value"/> può
+        ''' essere già stato riscritto dal campo).
         ''' </summary>
-        Public Event Written As EventHandler
+        Public Event Written As EventHandler(Of WrittenEventArgs)
 
         Private mMemoryArea As MemoryArea
 
@@ -95,8 +96,8 @@ Namespace Modbus
 
 #End Region
 
-        Friend Sub OnWritten()
-            RaiseEvent Written(Me, EventArgs.Empty)
+        Friend Sub OnWritten(valore As Object)
+            RaiseEvent Written(Me, New WrittenEventArgs(valore))
         End Sub
 
 #Region "Codifica"
@@ -163,6 +164,14 @@ Namespace Modbus
 
 #End Region
 
+    End Class
+
+    Public Class WrittenEventArgs
+        Inherits EventArgs
+        Public ReadOnly Property Value As Object
+        Friend Sub New(value As Object)
+            Me.Value = value
+        End Sub
     End Class
 
     ''' <summary>
