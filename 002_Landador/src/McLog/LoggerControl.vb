@@ -58,8 +58,10 @@ Namespace McLog
 
         Public Sub AddLine(dataOra As DateTime, tipo As TipoLog, messaggio As String) Implements ILogControl.AddLine
             If IsDisposed Then Exit Sub
-            If InvokeRequired Then
-                BeginInvoke(New Action(Of DateTime, TipoLog, String)(AddressOf AddLine), dataOra, tipo, messaggio)
+            ' Senza handle proprio (pannello mai mostrato) Mono non rimanda al thread della finestra: lo fa il form.
+            Dim ui As Control = If(IsHandleCreated, Me, If(TopLevelControl, Me))
+            If ui.InvokeRequired Then
+                ui.BeginInvoke(New Action(Of DateTime, TipoLog, String)(AddressOf AddLine), dataOra, tipo, messaggio)
                 Exit Sub
             End If
             Dim item As New ListViewItem(New String() {dataOra.ToString(mDateTimeFormat), tipo.ToString(), messaggio})
