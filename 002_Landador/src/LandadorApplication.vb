@@ -143,6 +143,8 @@ Partial Friend Class LandadorApplication
         End Get
         Set(value As Languages)
             mLanguage = value
+            ' La lingua scelta resta fra un avvio e l'altro.
+            If mSetting IsNot Nothing Then mSetting.Language = value
         End Set
     End Property
 

@@ -149,6 +149,7 @@ Public Class Project
         End Get
     End Property
 
+    <Xml.Serialization.XmlIgnore>
     Public ReadOnly Property DictionaryVars As Dictionary(Of Modbus.Variable, Mapping.Mapping) Implements ModbusUI.IModbusSlaveProject.DictionaryVars
         Get
             Return mMBSlaveDictionaryVars

@@ -139,6 +139,9 @@ Namespace Finestre
         End Sub
 
         Private Sub frm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+            ' Mono's Application.Exit raises Closing again on this form: once the exit is decided it goes through.
+            Static uscitaDecisa As Boolean
+            If uscitaDecisa Then Exit Sub
             ' A False result cancels the close before any setting is saved.
             If checkModificato() = False Then
                 e.Cancel = True
@@ -165,6 +168,7 @@ Namespace Finestre
                 ' With the driver stopped the application exits at once; otherwise the driver is
                 ' stopped through the same Stop menu item the user would click.
                 If n = 0 AndAlso .DriverAvviato = False Then
+                    uscitaDecisa = True
                     Application.Exit()
                 Else
                     If .DriverAvviato Then

@@ -26,6 +26,8 @@ Namespace McLog
             lvLog.Columns.Add("Tipo", 70)
             lvLog.Columns.Add("Messaggio", 600)
             Controls.Add(lvLog)
+            ' L'handle nasce sul thread dell'interfaccia, così InvokeRequired vale già prima che la scheda Log si veda.
+            CreateHandle()
         End Sub
 
         Public Property DateTimeFormat As String
