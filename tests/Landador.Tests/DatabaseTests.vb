@@ -1,0 +1,188 @@
+Imports System.Data
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Landador.Data.Layer
+Imports Campo = Landador.Driver
+Imports Db = Landador.Database.Driver
+
+''' <summary>
+''' Il modulo database del programma: una variabile di campo letta dal dispositivo Modbus di prova,
+''' mappata su un campo di una tabella (DatabaseProject → Connessione → Dispositivo → Variabile),
+''' scritta dal driver avviato nei database veri (.ci/start-databases) e in SQLite e file di testo.
+''' Senza licenza database vale la tolleranza demo di DatabaseProject.IsLicenzaDatabaseOK.
+''' </summary>
+Public Class DatabaseTests
+  Implements IDisposable
+
+  Private Const MARIADB As String = "Server=127.0.0.1;Port=3306;Database=landador_test;User ID=landador;Password=landador"
+  Private Const POSTGRESQL As String = "Host=127.0.0.1;Port=5432;Database=landador_test;Username=landador;Password=landador"
+
+  Private Shared ReadOnly mPorta As Integer = avviaDispositivo()
+  Private ReadOnly mApp As Landador.LandadorApplication = Applicazione.Pronta()
+  Private ReadOnly mTabella As String = "T" & System.Guid.NewGuid().ToString("N").Substring(0, 8)
+  Private ReadOnly mCartella As String = Path.Combine(Path.GetTempPath(), "landador_" & System.Guid.NewGuid().ToString("N"))
+
+  Private Shared Function avviaDispositivo() As Integer
+    Dim l As New TcpListener(IPAddress.Loopback, 0)
+    l.Start()
+    Dim porta As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+    l.Stop()
+    ModbusDevice.ModbusDevice.Start({"unit=1", $"tcp={porta}"})
+    Return porta
+  End Function
+
+  Public Sub New()
+    Directory.CreateDirectory(mCartella)
+    mApp.Progetto = New Campo.Project
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    mApp.DriverAvviato = False
+    mApp.Progetto.DisconnectAll()
+  End Sub
+
+  ''' <summary>Connessione FIELD → dispositivo DEV (unità 1) → variabili sui registri di tenuta.</summary>
+  Private Function variabiliDiCampo(ParamArray registri As Integer()) As List(Of Campo.Variabile)
+    Dim conn As New Campo.Connessione With {.Name = "FIELD", .TipoConnessione = Campo.TipiConnessione.ConnTCP, .HostRemoto = "127.0.0.1", .PortaRemota = mPorta}
+    mApp.Progetto.Connessioni.Add(conn)
+    Dim disp As New Campo.Dispositivo With {.Name = "DEV", .Indirizzo = 1, .Attivo = True}
+    conn.Dispositivi.Add(disp)
+    Dim vars As New List(Of Campo.Variabile)
+    For Each r In registri
+      Dim v As New Campo.Variabile With {.Name = "HR" & r, .Tipo = 4, .Indirizzo = r + 1, .Datatype = Campo.ProtocolDataType.TYPE_INT, .RefreshTime = 100, .Attivo = True}
+      disp.Variabili.Add(v)
+      vars.Add(v)
+    Next
+    Return vars
+  End Function
+
+  ''' <summary>Connessione DB → tabella mTabella con la chiave (Timestamp o ID) e un campo INT16 per variabile di campo.</summary>
+  Private Function tabella(ByVal tipo As Db.DatabaseTypes, ByVal stringa As String, ByVal vars As List(Of Campo.Variabile), Optional ByVal dueVie As Boolean = False) As Db.Dispositivo
+    Dim conn As New Db.Connessione With {.Name = "DB", .TipoConnessione = tipo, .StringaConnessione = stringa, .WatchTime = 1}
+    mApp.Progetto.DatabaseProject.Connessioni.Add(conn)
+    Dim disp As New Db.Dispositivo With {.Name = mTabella, .BidirectionalUpdate = dueVie, .SamplingTime = Landador.Controlli.SyncTimer.Intervals.i1sec}
+    conn.Dispositivi.Add(disp)
+    disp.Variabili.Add(New Db.Variabile With {.Name = If(dueVie, Db.Variabile.IDName, Db.Variabile.TimestampName), .TipoDati = If(dueVie, 3, 8)})
+    For Each v In vars
+      Dim dbVar As New Db.Variabile With {.Name = v.Name, .TipoDati = Landador.Data.DatabaseDataType.INT16}
+      disp.Variabili.Add(dbVar)
+      mApp.Progetto.DatabaseMappings.Add(New Landador.Mapping.Mapping(New Landador.Mapping.ModbusMap(v), New Landador.Mapping.DatabaseMap(dbVar)))
+    Next
+    mApp.Progetto.CheckMappings()
+    Return disp
+  End Function
+
+  Private Sub avvia()
+    mApp.DriverAvviato = True
+    mApp.Progetto.ConnectAll()
+  End Sub
+
+  Private Shared Function leggi(ByVal dl As DataLayer, ByVal sql As String) As DataTable
+    dl.Sql = dl.ReplaceDelimiters(sql)
+    Return dl.ExecuteDataTable()
+  End Function
+
+  Private Shared Function attendi(ByVal condizione As Func(Of Boolean), Optional ByVal secondi As Integer = 10) As Boolean
+    Dim fine As Date = Now.AddSeconds(secondi)
+    While Now < fine
+      If condizione() Then Return True
+      Threading.Thread.Sleep(100)
+    End While
+    Return condizione()
+  End Function
+
+  <Theory>
+  <InlineData(Db.DatabaseTypes.MySql)>
+  <InlineData(Db.DatabaseTypes.PostgreSQL)>
+  <InlineData(Db.DatabaseTypes.SQLite)>
+  <InlineData(Db.DatabaseTypes.TextFile)>
+  Public Sub Campionamento_ScriveRigheConTimestampEValori(ByVal tipo As Db.DatabaseTypes)
+    ModbusDevice.ModbusDevice.HoldingRegisters(10) = 1234
+    Dim vars = variabiliDiCampo(10, 11)
+    vars(1).Tipo = 3 ' registro d'ingresso fuori dal dispositivo: qualità cattiva
+    vars(1).Indirizzo = 20000
+    Dim stringa As String
+    Select Case tipo
+      Case Db.DatabaseTypes.MySql : stringa = MARIADB
+      Case Db.DatabaseTypes.PostgreSQL : stringa = POSTGRESQL
+      Case Db.DatabaseTypes.SQLite : stringa = "Data Source=" & Path.Combine(mCartella, "prova.db")
+      Case Else : stringa = "Data Source=" & mCartella
+    End Select
+    Dim disp = tabella(tipo, stringa, vars)
+    avvia()
+    Assert.True(attendi(Function() vars(0).Status = Campo.StatoEnum.Connesso), "campo " & vars(0).Status.ToString())
+    Dim dl As DataLayer = disp.Connessione.DataLayer
+    Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Select($"HR10 = 1234").Length >= 2), dl.LastError)
+    Dim t = leggi(dl, $"SELECT * FROM [{mTabella}]")
+    Assert.Equal({"Timestamp", "HR10", "HR11"}, t.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+    Dim riga = t.Select("HR10 = 1234").Last()
+    Assert.True(riga.IsNull("HR11"))
+    Dim ts As Date = Convert.ToDateTime(riga("Timestamp"), Globalization.CultureInfo.InvariantCulture)
+    Assert.InRange(ts, Now.AddSeconds(-10), Now.AddSeconds(1))
+    Assert.Equal(0, ts.Millisecond)
+  End Sub
+
+  ' Tabella a trigger: un campione sul fronte di salita della variabile di trigger (il primo valore letto non conta).
+  <Fact>
+  Public Sub Trigger_ScriveSulFronteDiSalita()
+    ModbusDevice.ModbusDevice.HoldingRegisters(30) = 0
+    ModbusDevice.ModbusDevice.HoldingRegisters(31) = 55
+    Dim disp = tabella(Db.DatabaseTypes.SQLite, "Data Source=" & Path.Combine(mCartella, "trigger.db"), variabiliDiCampo(30, 31))
+    disp.Variabili(1).TipoDati = Landador.Data.DatabaseDataType.BOOLEAN
+    disp.TriggerVar = disp.Variabili(1).ToString()
+    avvia()
+    Dim dl As DataLayer = disp.Connessione.DataLayer
+    Dim righe = Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count
+    Assert.True(attendi(Function() disp.Variabili(1).Status = Db.StatoEnum.Connesso))
+    Threading.Thread.Sleep(1500)
+    Assert.Equal(0, righe())
+    ModbusDevice.ModbusDevice.HoldingRegisters(30) = 1
+    Assert.True(attendi(Function() righe() = 1))
+    ModbusDevice.ModbusDevice.HoldingRegisters(30) = 0
+    Threading.Thread.Sleep(1500)
+    Assert.Equal(1, righe())
+    Assert.Equal(55, CInt(leggi(dl, $"SELECT * FROM [{mTabella}]").Rows(0)("HR31")))
+  End Sub
+
+  ' Tabella a due vie: il valore del campo va nella riga 1, un valore cambiato nel database torna al campo.
+  <Fact>
+  Public Sub DueVie_ValoreCambiatoNelDatabaseScrittoAlCampo()
+    ModbusDevice.ModbusDevice.HoldingRegisters(20) = 5
+    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB, variabiliDiCampo(20), dueVie:=True)
+    avvia()
+    Using dl As DataLayer = DataLayerFactory.GetInstance(DatabaseTypes.MySql, MARIADB, False)
+      dl.Open()
+      Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}] WHERE [ID] = 1 AND [HR20] = 5").Rows.Count = 1), dl.LastError)
+      dl.Sql = dl.ReplaceDelimiters($"UPDATE [{mTabella}] SET [HR20] = 77 WHERE [ID] = 1")
+      dl.ExecuteNonQuery()
+    End Using
+    Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(20) = 77))
+  End Sub
+
+  ' Connessione fallita: DatabaseError (nel log) e nuovi tentativi ogni WatchTime finché il database non c'è.
+  <Fact>
+  Public Sub ConnessioneFallita_SollevaDatabaseErrorERiprova()
+    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
+    Dim errori As Integer
+    AddHandler disp.Connessione.DataLayer.DatabaseError, Sub(s, e) errori += 1
+    avvia()
+    Assert.True(attendi(Function() errori >= 2))
+    Assert.Equal(Db.StatoEnum.Errore, disp.Connessione.Status)
+  End Sub
+
+  ' Senza la licenza database (Reg.License la rifiuta) si scrivono i 100 campioni demo e poi nessuno.
+  <Fact>
+  Public Sub SenzaLicenza_DopoICampioniDemoNonScrivePiu()
+    Assert.False(mApp.License.Option3LicenseIsOK)
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(10))
+    disp.SamplingTime = Landador.Controlli.SyncTimer.Intervals.MILLI_5
+    avvia()
+    Dim csv As String = Path.Combine(mCartella, mTabella & ".csv")
+    Dim righe = Function() If(File.Exists(csv), File.ReadAllLines(csv).Length - 1, 0)
+    Assert.True(attendi(Function() righe() >= 100))
+    Threading.Thread.Sleep(1000)
+    Assert.Equal(100, righe())
+  End Sub
+
+End Class
