@@ -142,6 +142,8 @@ Public Class DatabaseControl
             Dim mapping = mDictionaryVars(var)
             mMappings.Remove(mapping)
             mDictionaryVars.Remove(var)
+            ' Unlinked, or its maps would still pass values on (a removed map wrote its field).
+            mapping.Map1.MappedVar = Nothing : mapping.Map2.MappedVar = Nothing
             OnTextChanged(EventArgs.Empty)
         End If
     End Sub
@@ -352,10 +354,10 @@ Public Class DatabaseControl
         ' si sta trascinando una variabile dalla FlexGrid?
         ' è possibile trascinarla solo se la variabile è già mappata
         If mCheckingDrag AndAlso Math.Abs(mPtDown.X - e.X) + Math.Abs(mPtDown.Y - e.Y) > 5 Then
+            ' no need to check anymore (cleared first: under Mono the drag loop still sends MouseMove here)
+            mCheckingDrag = False
             ' do internal drag
             DoDragDrop("InternalDrop", DragDropEffects.Move)
-            ' no need to check anymore
-            mCheckingDrag = False
         End If
     End Sub
 
@@ -405,8 +407,8 @@ Public Class DatabaseControl
         For Each row As Row In grd.Rows.Selected
             Dim variabile As Variabile = DirectCast(CType(row, RowCol).UserData, Variabile)
             vars.Add(variabile)
-            Dim map As Mapping.Mapping = mDictionaryVars(variabile)
-            If map IsNot Nothing Then mappatura.Add(variabile, map)
+            Dim map As Mapping.Mapping = Nothing
+            If mDictionaryVars.TryGetValue(variabile, map) Then mappatura.Add(variabile, map)
             eliminaVariabile(variabile)
         Next
 
@@ -419,6 +421,7 @@ Public Class DatabaseControl
         ' rows 4 and 5.
         For y As Integer = 0 To vars.Count - 1
             Dim var As Variabile = vars(y)
+            If Not mappatura.ContainsKey(var) Then Continue For
             Dim m As Mapping.Mapping = mappatura(var)
             Dim v As Variabile = DirectCast(grd.Rows(i + y).UserData, Variabile)
             m.Map2 = New DatabaseMap(v)
