@@ -133,7 +133,7 @@ Namespace Database.Driver
             Friend Set(value As Object)
                 ' Values are accepted only while the device is connected. Accepting one also marks
                 ' the variable itself Connesso.
-                If Dispositivo.Status <> StatoEnum.Connesso Then Return
+                If Dispositivo Is Nothing OrElse Dispositivo.Status <> StatoEnum.Connesso Then Return
                 mValue = value
                 mStato = StatoEnum.Connesso
                 If mParent Is Nothing Then Return
