@@ -40,6 +40,12 @@ Public Class DatabaseTests
   Public Sub Dispose() Implements IDisposable.Dispose
     mApp.DriverAvviato = False
     mApp.Progetto.DisconnectAll()
+    For Each conn In mApp.Progetto.DatabaseProject.Connessioni.Where(Function(c) c.TipoConnessione = Db.DatabaseTypes.MySql OrElse c.TipoConnessione = Db.DatabaseTypes.PostgreSQL)
+      Using dl = lettore(conn)
+        dl.Sql = dl.ReplaceDelimiters($"DROP TABLE IF EXISTS [{mTabella}]")
+        dl.ExecuteNonQuery()
+      End Using
+    Next
   End Sub
 
   ''' <summary>Connessione FIELD → dispositivo DEV (unità 1) → variabili sui registri di tenuta.</summary>
@@ -73,10 +79,21 @@ Public Class DatabaseTests
     Return disp
   End Function
 
-  Private Sub avvia()
+  ''' <summary>
+  ''' Start: tabelle connesse (e trigger armati) prima della prima lettura del campo, come nella
+  ''' finestra, dove gli eventi del campo passano dal suo thread dopo Start.
+  ''' </summary>
+  Private Sub avvia(Optional ByVal tabellePrima As Boolean = True)
     mApp.DriverAvviato = True
+    If tabellePrima Then mApp.Progetto.DatabaseProject.ConnectAll()
     mApp.Progetto.ConnectAll()
   End Sub
+
+  ''' <summary>Una connessione propria per leggere: quella del driver è in uso dai suoi timer.</summary>
+  Private Shared Function lettore(ByVal conn As Db.Connessione) As DataLayer
+    lettore = DataLayerFactory.GetInstance(CType(conn.TipoConnessione, DatabaseTypes), conn.StringaConnessione, False)
+    lettore.Open()
+  End Function
 
   Private Shared Function leggi(ByVal dl As DataLayer, ByVal sql As String) As DataTable
     dl.Sql = dl.ReplaceDelimiters(sql)
@@ -112,15 +129,57 @@ Public Class DatabaseTests
     Dim disp = tabella(tipo, stringa, vars)
     avvia()
     Assert.True(attendi(Function() vars(0).Status = Campo.StatoEnum.Connesso), "campo " & vars(0).Status.ToString())
-    Dim dl As DataLayer = disp.Connessione.DataLayer
-    Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Select($"HR10 = 1234").Length >= 2), dl.LastError)
-    Dim t = leggi(dl, $"SELECT * FROM [{mTabella}]")
+    Dim t As DataTable
+    Using dl = lettore(disp.Connessione)
+      Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Select($"HR10 = 1234").Length >= 2), dl.LastError)
+      t = leggi(dl, $"SELECT * FROM [{mTabella}]")
+    End Using
     Assert.Equal({"Timestamp", "HR10", "HR11"}, t.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
     Dim riga = t.Select("HR10 = 1234").Last()
     Assert.True(riga.IsNull("HR11"))
     Dim ts As Date = Convert.ToDateTime(riga("Timestamp"), Globalization.CultureInfo.InvariantCulture)
     Assert.InRange(ts, Now.AddSeconds(-10), Now.AddSeconds(1))
     Assert.Equal(0, ts.Millisecond)
+  End Sub
+
+  ' Finestra database: una tabella nuova dalla sua finestra ha il campionamento proposto (30 sec) e il campo Timestamp.
+  <Fact>
+  Public Sub FinestraDatabase_NuovaTabellaCampionataOgni30Secondi()
+    Dim conn As New Db.Connessione With {.Name = "DB", .TipoConnessione = Db.DatabaseTypes.TextFile, .StringaConnessione = "Data Source=" & mCartella}
+    mApp.Progetto.DatabaseProject.Connessioni.Add(conn)
+    Using owner As New Windows.Forms.Form, main As New Landador.Database.Finestre.frmDatabaseMain
+      owner.Show()
+      main.Show(owner)
+      Using fd As New Landador.Database.Finestre.frmDispositivi(main.GetNodoConnessione(conn))
+        fd.Show(main)
+        fd.txtNome.Text = "TAB"
+        fd.NavigationBar.btnOK.PerformClick()
+      End Using
+      main.Close()
+    End Using
+    Dim disp = conn.GetDispositivo("TAB")
+    Assert.Equal(Landador.Controlli.SyncTimer.Intervals.i30sec, disp.SamplingTime)
+    Assert.Equal({Db.Variabile.TimestampName}, disp.Variabili.Select(Function(v) v.Name))
+  End Sub
+
+  ' Finestra di mappatura: una mappatura tolta sparisce dal progetto e i suoi capi non si passano più valori.
+  <Fact>
+  Public Sub Mappatura_TolteNonPassaPiuValori()
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(40))
+    Dim m = mApp.Progetto.DatabaseMappings(0)
+    Landador.Controlli.Renderer.Utils.SetManagerRenderer(Landador.Controlli.Renderer.Utils.RendererType.Office_2007)
+    Using frm As New Windows.Forms.Form, ctl As New Landador.Database.DatabaseControl
+      frm.Controls.Add(ctl)
+      frm.Show()
+      ctl.UpdateTV(mApp.Progetto.DatabaseProject, mApp.Progetto.DatabaseMappings)
+      Assert.Equal(2, ctl.grd.Rows.Count)
+      ctl.grd.Rows(1).Selected = True
+      ctl.cmsElimina.PerformClick()
+    End Using
+    Assert.Empty(mApp.Progetto.DatabaseMappings)
+    Assert.Empty(mApp.Progetto.DatabaseProject.DictionaryVars)
+    Assert.Null(m.Map1.MappedVar)
+    Assert.Null(m.Map2.MappedVar)
   End Sub
 
   ' Tabella a trigger: un campione sul fronte di salita della variabile di trigger (il primo valore letto non conta).
@@ -132,17 +191,18 @@ Public Class DatabaseTests
     disp.Variabili(1).TipoDati = Landador.Data.DatabaseDataType.BOOLEAN
     disp.TriggerVar = disp.Variabili(1).ToString()
     avvia()
-    Dim dl As DataLayer = disp.Connessione.DataLayer
-    Dim righe = Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count
-    Assert.True(attendi(Function() disp.Variabili(1).Status = Db.StatoEnum.Connesso))
-    Threading.Thread.Sleep(1500)
-    Assert.Equal(0, righe())
-    ModbusDevice.ModbusDevice.HoldingRegisters(30) = 1
-    Assert.True(attendi(Function() righe() = 1))
-    ModbusDevice.ModbusDevice.HoldingRegisters(30) = 0
-    Threading.Thread.Sleep(1500)
-    Assert.Equal(1, righe())
-    Assert.Equal(55, CInt(leggi(dl, $"SELECT * FROM [{mTabella}]").Rows(0)("HR31")))
+    Using dl = lettore(disp.Connessione)
+      Dim righe = Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count
+      Assert.True(attendi(Function() disp.Variabili(1).Status = Db.StatoEnum.Connesso))
+      Threading.Thread.Sleep(1500)
+      Assert.Equal(0, righe())
+      ModbusDevice.ModbusDevice.HoldingRegisters(30) = 1
+      Assert.True(attendi(Function() righe() = 1))
+      ModbusDevice.ModbusDevice.HoldingRegisters(30) = 0
+      Threading.Thread.Sleep(1500)
+      Assert.Equal(1, righe())
+      Assert.Equal(55, CInt(leggi(dl, $"SELECT * FROM [{mTabella}]").Rows(0)("HR31")))
+    End Using
   End Sub
 
   ' Tabella a due vie: il valore del campo va nella riga 1, un valore cambiato nel database torna al campo.
@@ -151,8 +211,7 @@ Public Class DatabaseTests
     ModbusDevice.ModbusDevice.HoldingRegisters(20) = 5
     Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB, variabiliDiCampo(20), dueVie:=True)
     avvia()
-    Using dl As DataLayer = DataLayerFactory.GetInstance(DatabaseTypes.MySql, MARIADB, False)
-      dl.Open()
+    Using dl = lettore(disp.Connessione)
       Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}] WHERE [ID] = 1 AND [HR20] = 5").Rows.Count = 1), dl.LastError)
       dl.Sql = dl.ReplaceDelimiters($"UPDATE [{mTabella}] SET [HR20] = 77 WHERE [ID] = 1")
       dl.ExecuteNonQuery()
@@ -166,7 +225,7 @@ Public Class DatabaseTests
     Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
     Dim errori As Integer
     AddHandler disp.Connessione.DataLayer.DatabaseError, Sub(s, e) errori += 1
-    avvia()
+    avvia(tabellePrima:=False)
     Assert.True(attendi(Function() errori >= 2))
     Assert.Equal(Db.StatoEnum.Errore, disp.Connessione.Status)
   End Sub
@@ -177,7 +236,7 @@ Public Class DatabaseTests
     Assert.False(mApp.License.Option3LicenseIsOK)
     Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(10))
     disp.SamplingTime = Landador.Controlli.SyncTimer.Intervals.MILLI_5
-    avvia()
+    avvia(tabellePrima:=False)
     Dim csv As String = Path.Combine(mCartella, mTabella & ".csv")
     Dim righe = Function() If(File.Exists(csv), File.ReadAllLines(csv).Length - 1, 0)
     Assert.True(attendi(Function() righe() >= 100))
