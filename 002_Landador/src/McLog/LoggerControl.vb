@@ -26,8 +26,6 @@ Namespace McLog
             lvLog.Columns.Add("Tipo", 70)
             lvLog.Columns.Add("Messaggio", 600)
             Controls.Add(lvLog)
-            ' Handle subito: sotto Mono InvokeRequired è False finché manca, e le righe di altri thread toccherebbero la lista.
-            CreateHandle()
         End Sub
 
         Public Property DateTimeFormat As String
