@@ -17,7 +17,7 @@ Public Class DialogsTests
     ''' </summary>
     Private Shared Function finestra() As frmMain
         Dim app As LandadorApplication = Applicazione.Pronta()
-        If LandadorApplication.FormMain Is Nothing Then
+        If LandadorApplication.FormMain Is Nothing OrElse LandadorApplication.FormMain.IsDisposed Then
             app.Init(True, True)
             With app.Setting
                 .Avviato = False
