@@ -17,6 +17,8 @@ Public Class DialogsTests
     ''' </summary>
     Private Shared Function finestra() As frmMain
         Dim app As LandadorApplication = Applicazione.Pronta()
+        ' Un progetto modificato da un test precedente farebbe chiedere di salvarlo all'avvio.
+        app.Modificato = False
         If LandadorApplication.FormMain Is Nothing OrElse LandadorApplication.FormMain.IsDisposed Then
             app.Init(True, True)
             With app.Setting
