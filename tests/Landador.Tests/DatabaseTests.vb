@@ -85,8 +85,11 @@ Public Class DatabaseTests
   ''' </summary>
   Private Sub avvia(Optional ByVal tabellePrima As Boolean = True)
     mApp.DriverAvviato = True
-    If tabellePrima Then mApp.Progetto.DatabaseProject.ConnectAll()
-    mApp.Progetto.ConnectAll()
+    If Not tabellePrima Then mApp.Progetto.ConnectAll() : Return
+    mApp.Progetto.DatabaseProject.ConnectAll()
+    For Each conn As Campo.Connessione In mApp.Progetto.Connessioni
+      conn.Connetti()
+    Next
   End Sub
 
   ''' <summary>Una connessione propria per leggere: quella del driver è in uso dai suoi timer.</summary>
@@ -97,7 +100,8 @@ Public Class DatabaseTests
 
   Private Shared Function leggi(ByVal dl As DataLayer, ByVal sql As String) As DataTable
     dl.Sql = dl.ReplaceDelimiters(sql)
-    Return dl.ExecuteDataTable()
+    leggi = dl.ExecuteDataTable()
+    Assert.False(dl.IsError, dl.LastError)
   End Function
 
   Private Shared Function attendi(ByVal condizione As Func(Of Boolean), Optional ByVal secondi As Integer = 10) As Boolean

@@ -9,7 +9,8 @@ Namespace Data.Layer
 
     ''' <summary>
     ''' AutoEnlist off: after WCF calls under Mono an enlisting connection was seen running inside an
-    ''' XA transaction, where CREATE TABLE is refused.
+    ''' XA transaction, where CREATE TABLE is refused (the same for PostgreSQL and SQLite below: their
+    ''' rows stayed in a transaction no other connection saw).
     ''' </summary>
     Public Sub New(ByVal connectionString As String)
       MyBase.New(DatabaseTypes.MySql, New MySqlConnector.MySqlConnectionStringBuilder(connectionString) With {.AutoEnlist = False}.ConnectionString,
@@ -54,7 +55,8 @@ Namespace Data.Layer
     Inherits DataLayer
 
     Public Sub New(ByVal connectionString As String)
-      MyBase.New(DatabaseTypes.PostgreSQL, connectionString, New Npgsql.NpgsqlConnection())
+      MyBase.New(DatabaseTypes.PostgreSQL, New Npgsql.NpgsqlConnectionStringBuilder(connectionString) With {.Enlist = False}.ConnectionString,
+                 New Npgsql.NpgsqlConnection())
     End Sub
 
     Protected Overrides ReadOnly Property IdentifierDelimiters As String
@@ -81,7 +83,8 @@ Namespace Data.Layer
     Inherits DataLayer
 
     Public Sub New(ByVal connectionString As String)
-      MyBase.New(DatabaseTypes.SQLite, connectionString, New Mono.Data.Sqlite.SqliteConnection())
+      MyBase.New(DatabaseTypes.SQLite, New Mono.Data.Sqlite.SqliteConnectionStringBuilder(connectionString) With {.Enlist = False}.ConnectionString,
+                 New Mono.Data.Sqlite.SqliteConnection())
     End Sub
 
     Protected Overrides Function tablesSql(ByVal includeViews As Boolean) As String
