@@ -29,8 +29,10 @@ Partial Friend Class LandadorApplication
     ''' Tutto quello che InitService crea prima di passare il controllo al gestore dei servizi.
     ''' </summary>
     Friend Sub PreparaServizio()
-        InitComune()
         mServiceSetting = ServiceSettings.RestoreOrEmpty(FileImpostazioniServizio)
+        ' La lingua del servizio vale dalla prima riga di log.
+        ImpostaCultura(mServiceSetting.Language)
+        InitComune()
         mServiceLogger = New McLog.Log("LandadorService")
         If mServiceSetting.SettingsServiceLog IsNot Nothing Then mServiceLogger.Impostazioni = mServiceSetting.SettingsServiceLog
         mSetting = Settings.RestoreOrEmpty(FileImpostazioni)

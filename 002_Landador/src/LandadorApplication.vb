@@ -38,8 +38,10 @@ Partial Friend Class LandadorApplication
     ''' chiesta la finestra principale.
     ''' </summary>
     Public Sub Init(ByVal caricaConfigurazione As Boolean, ByVal creaFinestra As Boolean)
-        InitComune()
         mSetting = Settings.RestoreOrEmpty(FileImpostazioni)
+        ' Tabelle di configurazione e finestra nascono già nella lingua salvata.
+        ImpostaCultura(mSetting.Language)
+        InitComune()
         msFormMain = New Finestre.frmMain(Me)
         msLogger = New McLog.Log("Landador")
         With msLogger
@@ -169,6 +171,33 @@ Partial Friend Class LandadorApplication
 #Region "Guida, lingua e licenza"
     Public Sub SetHelpFile(ByVal lang As Languages)
         mHTMLHelp.Cartella = CartellaGuida(lang)
+    End Sub
+
+    ''' <summary>
+    ''' Cultura della lingua per interfaccia e formati (English formatta con la cultura
+    ''' invariante, l'italiano usa it-IT per entrambi) e per le classi di risorse, che valgono
+    ''' così su ogni thread.
+    ''' </summary>
+    Friend Sub ImpostaCultura(ByVal lang As Languages)
+        If lang = Languages.English Then
+            Utils.CultureManager.ApplicationUICulture = New CultureInfo("en")
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+        Else
+            Utils.CultureManager.ApplicationUICulture = New CultureInfo("it-IT")
+            Thread.CurrentThread.CurrentCulture = New CultureInfo("it-IT")
+        End If
+        ' Each resource class keeps its own culture, so all of them must be updated together
+        ' to stay in one language.
+        Dim c As CultureInfo = Thread.CurrentThread.CurrentUICulture
+        ' Aggiorna la cultura di Risorse.TestiCommon.
+        Risorse.TestiCommon.Culture = c
+        ' Aggiorna la cultura di Risorse.TestiComuni.
+        Risorse.TestiComuni.Culture = c
+        ' Aggiorna la cultura del componente OPC error
+        Risorse.OPCError.Culture = c
+        MLS.Culture = c
+        ' Aggiorna la cultura del componente Database
+        Database.modMain.UpdateLanguage()
     End Sub
 
     ''' <summary>

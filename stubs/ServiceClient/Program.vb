@@ -3,7 +3,7 @@
 ' the operations named there in order and prints every callback it gets.
 '
 '   mono ServiceClient.exe net.tcp://127.0.0.1:8523/Landador/ServiceChannel Connect GetSettings
-'        SetSettings=/path/project.mosX StartApplication RefreshApplication StopApplication
+'        Language=ITALIAN SetSettings=/path/project.mosX StartApplication RefreshApplication StopApplication
 '        SetAppSettings Disconnect
 Imports System.ServiceModel
 Imports System.Threading
@@ -60,6 +60,9 @@ Module Program
                     Dim s As ServiceSettings = If(cb.Settings, New ServiceSettings())
                     s.ProjectFile = argomento
                     channel.SetSettings(s)
+                Case "Language"
+                    If cb.Settings Is Nothing Then cb.Settings = New ServiceSettings()
+                    cb.Settings.Language = CType([Enum].Parse(GetType(Languages), argomento, True), Languages)
                 Case "StartApplication" : channel.StartApplication()
                 Case "StopApplication" : channel.StopApplication()
                 Case "RefreshApplication" : channel.RefreshApplication()

@@ -189,6 +189,33 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub Lingua_SalvataValeDallAvvio()
+        For Each l In {(Languages.ITALIAN, "en", "Seriale (COM)", "Tempo di refresh [ms]", "Data/Ora", "Stringa di connessione - MYSQL"),
+                       (Languages.ENGLISH, "it-IT", "Serial (COM)", "Refresh time [ms]", "Date/Time", "Connection string - MYSQL")}
+            Dim s = Settings.RestoreOrEmpty(mApp.FileImpostazioni)
+            s.Language = l.Item1
+            s.Save(mApp.FileImpostazioni)
+            ' Il processo parte con la cultura dell'altra lingua.
+            Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(l.Item2)
+            Dim f = avvia()
+            Try
+                Assert.Equal(l.Item3, f.grdConnessioni.Cols("TipoConnessione").DataMap(Driver.TipiConnessione.ConnCOM))
+                Assert.Equal(l.Item4, griglia(f).Cols("CurrentRefreshTime").Caption)
+                Assert.Equal(l.Item5, f.ctlLogger.lvLog.Columns(0).Text)
+                Dim titolo As String = Nothing
+                rispondi(Sub(d)
+                             titolo = d.Text
+                             d.Close()
+                         End Sub)
+                Data.Connection.DataConnection.ConfigureConnectionString(Data.Connection.DataSources.MYSQL, String.Empty)
+                Assert.Equal(l.Item6, titolo)
+            Finally
+                chiudi(f)
+            End Try
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Tray_NascondiMostraEsci()
         Dim f = avvia()
         Try

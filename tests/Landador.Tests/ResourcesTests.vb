@@ -46,6 +46,9 @@ Public Class ResourcesTests
     Public Sub Risorse_SegnapostoESatelliteInglese()
         Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture
         Try
+            ' Senza una lingua scelta le classi seguono la cultura del thread.
+            TestiCommon.Culture = Nothing
+            TestiComuni.Culture = Nothing
             Thread.CurrentThread.CurrentUICulture = New CultureInfo("it-IT")
             Assert.Equal("Riga 3: aggiunta la variabile Temp", String.Format(TestiCommon.ImportAdd, 3, "Temp"))
             Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")

@@ -132,6 +132,16 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
+    Public Sub SetSettings_LaLinguaValeSuOgniThread()
+        Dim indirizzo = Applicazione.Pronta().ServiceSetting.ChannelAddress
+        For Each l In {(Languages.ITALIAN, "Comunicazione arrestata"), (Languages.ENGLISH, "Communication stopped")}
+            mCanale.SetSettings(New ServiceSettings With {.Language = l.Item1, .ChannelAddress = indirizzo})
+            mClient.Attendi("SendSettings")
+            Assert.Equal(l.Item2, Risorse.TestiCommon.StopComunicazione)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StopServiceChannel_ConClientCollegato_ShutdownRequestEFalse()
         Assert.False(Applicazione.Pronta().StopServiceChannel())
         mClient.Attendi("ShutdownRequest")

@@ -269,5 +269,32 @@ Namespace Risorse
                 Return ResourceManager.GetString("TriggerModeFS", resourceCulture)
             End Get
         End Property
+        
+        '''<summary>
+        '''  Cerca una stringa localizzata simile a Porta.
+        '''</summary>
+        Public Shared ReadOnly Property Porta() As String
+            Get
+                Return ResourceManager.GetString("Porta", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Cerca una stringa localizzata simile a Utente.
+        '''</summary>
+        Public Shared ReadOnly Property Utente() As String
+            Get
+                Return ResourceManager.GetString("Utente", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Cerca una stringa localizzata simile a Cartella.
+        '''</summary>
+        Public Shared ReadOnly Property Cartella() As String
+            Get
+                Return ResourceManager.GetString("Cartella", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

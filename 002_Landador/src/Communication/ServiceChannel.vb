@@ -98,6 +98,7 @@ Public Class ServiceChannel
       End If
       ' Language is applied whether or not the application is running.
       LandadorApplication.ServiceSetting.Language = .Language
+      LandadorApplication.ImpostaCultura(.Language)
     End With
     LandadorApplication.SaveServiceSetting()
     ' The saved settings go back only to the caller, not to the other sessions.

@@ -459,19 +459,10 @@ Namespace Finestre
 
         Private Sub setLanguage(ByVal lang As Languages)
             With mLandadorApplication
-                ' Cultures change only when the language differs; English formats with the
-                ' invariant culture, Italian uses it-IT for both UI and formatting.
+                ' Cultures change only when the language differs.
                 If .Language <> lang Then
-                    If lang = Languages.English Then
-                        Utils.CultureManager.ApplicationUICulture = New CultureInfo("en")
-                        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
-                    Else
-                        Utils.CultureManager.ApplicationUICulture = New CultureInfo("it-IT")
-                        Thread.CurrentThread.CurrentCulture = New CultureInfo("it-IT")
-                    End If
+                    .ImpostaCultura(lang)
                     .Language = lang
-                    ' Resource cultures are taken from the thread's UI culture at this point.
-                    setResourcesCulture()
 
                     mLandadorApplication.SetHelpFile(.Language)
 
@@ -511,20 +502,6 @@ Namespace Finestre
                 Me.msStrumentiConfigServer.Visible = False
                 rendering()
             End With
-        End Sub
-
-        Private Sub setResourcesCulture()
-            ' Each resource class keeps its own culture, so all of them must be updated together
-            ' to stay in one language.
-            Dim c As CultureInfo = Thread.CurrentThread.CurrentUICulture
-            ' Aggiorna la cultura di Risorse.TestiCommon.
-            Risorse.TestiCommon.Culture = c
-            ' Aggiorna la cultura di Risorse.TestiComuni.
-            Risorse.TestiComuni.Culture = c
-            ' Aggiorna la cultura del componente OPC error
-            Risorse.OPCError.Culture = c
-            ' Aggiorna la cultura del componente Database
-            Database.modMain.UpdateLanguage()
         End Sub
 
         Private Sub grdCommand_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles grdCommand.Paint

@@ -22,12 +22,10 @@ Namespace McLog
                 .FullRowSelect = True,
                 .HideSelection = False,
                 .OwnerDraw = True}
-            lvLog.Columns.Add("Data/Ora", 150)
-            lvLog.Columns.Add("Tipo", 70)
-            lvLog.Columns.Add("Messaggio", 600)
+            lvLog.Columns.Add(MLS.DataOra, 150)
+            lvLog.Columns.Add(Risorse.TestiComuni.Tipo, 70)
+            lvLog.Columns.Add(MLS.Messaggio, 600)
             Controls.Add(lvLog)
-            ' L'handle nasce sul thread dell'interfaccia, così InvokeRequired vale già prima che la scheda Log si veda.
-            CreateHandle()
         End Sub
 
         Public Property DateTimeFormat As String

@@ -63,7 +63,7 @@ Namespace Modbus
             listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
             listener.Start()
             mListener = listener
-            WriteLog(String.Format("{0}: in ascolto sulla porta {1}", Name, Port), TipoLog.Info)
+            WriteLog(String.Format(ModbusUI.TestiModbusSlave.InAscolto, Name, Port), TipoLog.Info)
             Dim t = accetta(listener)
         End Sub
 
@@ -79,7 +79,7 @@ Namespace Modbus
             For Each client In clients
                 client.Close()
             Next
-            WriteLog(String.Format("{0}: fermato", Name), TipoLog.Info)
+            WriteLog(String.Format(ModbusUI.TestiModbusSlave.Fermato, Name), TipoLog.Info)
         End Sub
 
         Private Async Function accetta(listener As TcpListener) As Task
@@ -101,7 +101,7 @@ Namespace Modbus
                 mClients.Add(client)
             End SyncLock
             Interlocked.Increment(mClientNumber)
-            WriteLog(String.Format("{0}: client {1} connesso", Name, remoto), TipoLog.Info)
+            WriteLog(String.Format(ModbusUI.TestiModbusSlave.ClientConnesso, Name, remoto), TipoLog.Info)
             Try
                 Dim stream = client.GetStream()
                 Dim header(6) As Byte
@@ -129,7 +129,7 @@ Namespace Modbus
                 mClients.Remove(client)
             End SyncLock
             Interlocked.Decrement(mClientNumber)
-            WriteLog(String.Format("{0}: client {1} disconnesso", Name, remoto), TipoLog.Info)
+            WriteLog(String.Format(ModbusUI.TestiModbusSlave.ClientDisconnesso, Name, remoto), TipoLog.Info)
         End Function
 
         Private Shared Async Function leggi(stream As NetworkStream, buffer As Byte()) As Task(Of Boolean)

@@ -48,7 +48,7 @@ Namespace Modbus
                 Try
                     slave.Connect()
                 Catch ex As Exception
-                    slave.WriteLog(String.Format("{0}: avvio sulla porta {1} fallito: {2}", slave.Name, slave.Port, ex.Message), TipoLog.Error)
+                    slave.WriteLog(String.Format(ModbusUI.TestiModbusSlave.AvvioFallito, slave.Name, slave.Port, ex.Message), TipoLog.Error)
                 End Try
             Next
         End Sub

@@ -256,6 +256,51 @@ Namespace ModbusUI
             End Get
         End Property
 
+        ''' <summary>
+        ''' {0}: in ascolto sulla porta {1}
+        ''' </summary>
+        Friend Shared ReadOnly Property InAscolto As String
+            Get
+                Return testo("InAscolto")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' {0}: fermato
+        ''' </summary>
+        Friend Shared ReadOnly Property Fermato As String
+            Get
+                Return testo("Fermato")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' {0}: client {1} connesso
+        ''' </summary>
+        Friend Shared ReadOnly Property ClientConnesso As String
+            Get
+                Return testo("ClientConnesso")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' {0}: client {1} disconnesso
+        ''' </summary>
+        Friend Shared ReadOnly Property ClientDisconnesso As String
+            Get
+                Return testo("ClientDisconnesso")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' {0}: avvio sulla porta {1} fallito: {2}
+        ''' </summary>
+        Friend Shared ReadOnly Property AvvioFallito As String
+            Get
+                Return testo("AvvioFallito")
+            End Get
+        End Property
+
     End Class
 
 End Namespace

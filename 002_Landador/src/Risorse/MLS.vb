@@ -163,4 +163,16 @@ Friend Class MLS
         End Get
     End Property
 
+    Friend Shared ReadOnly Property DataOra() As String
+        Get
+            Return ResourceManager.GetString("DataOra", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property Messaggio() As String
+        Get
+            Return ResourceManager.GetString("Messaggio", resourceCulture)
+        End Get
+    End Property
+
 End Class

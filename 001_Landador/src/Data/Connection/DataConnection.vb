@@ -23,7 +23,8 @@ Namespace Data.Connection
     ''' </summary>
     Public Shared Sub ConfigureConnectionString(ByVal source As DataSources, ByRef connectionString As String)
       Using frm As New frmStringaConnessione(source, connectionString)
-        If frm.ShowDialog() = DialogResult.OK Then connectionString = frm.StringaConnessione
+        ' Centrata sulla finestra che la chiede, l'ultima aperta.
+        If frm.ShowDialog(Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)) = DialogResult.OK Then connectionString = frm.StringaConnessione
       End Using
     End Sub
   End Class
@@ -55,7 +56,7 @@ Namespace Data.Connection
         mBuilder.Clear()
       End Try
 
-      Text = "Stringa di connessione - " & source.ToString()
+      Text = Risorse.TestiDatabase.StringaConnessione & " - " & source.ToString()
       FormBorderStyle = FormBorderStyle.FixedDialog
       MaximizeBox = False
       MinimizeBox = False
@@ -74,19 +75,19 @@ Namespace Data.Connection
           End If
           If porta.Length = 0 Then porta = If(source = DataSources.MYSQL, "3306", If(source = DataSources.POSTGRESQL, "5432", ""))
           riga("Server", txtServer, If(server.Length = 0, "localhost", server))
-          riga("Porta", txtPorta, porta)
+          riga(Risorse.TestiDatabase.Porta, txtPorta, porta)
           riga("Database", txtDatabase, valore(chiaviDatabase))
-          riga("Utente", txtUtente, valore(chiaviUtente))
+          riga(Risorse.TestiDatabase.Utente, txtUtente, valore(chiaviUtente))
           riga("Password", txtPassword, valore(chiaviPassword))
         Case Else
-          riga(If(source = DataSources.TEXTFILE, "Cartella", "File"), txtPercorso, valore(chiaviPercorso))
+          riga(If(source = DataSources.TEXTFILE, Risorse.TestiDatabase.Cartella, "File"), txtPercorso, valore(chiaviPercorso))
           Dim btnSfoglia As New Button With {.Text = "...", .Width = 30}
           AddHandler btnSfoglia.Click, AddressOf sfoglia
           tlp.Controls.Add(btnSfoglia, 2, tlp.RowCount - 1)
       End Select
 
       Dim btnOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
-      Dim btnAnnulla As New Button With {.Text = "Annulla", .DialogResult = DialogResult.Cancel}
+      Dim btnAnnulla As New Button With {.Text = MLS.Annulla, .DialogResult = DialogResult.Cancel}
       Dim pulsanti As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .AutoSize = True, .Dock = DockStyle.Fill}
       pulsanti.Controls.AddRange({btnAnnulla, btnOK})
       tlp.Controls.Add(pulsanti, 0, tlp.RowCount)
