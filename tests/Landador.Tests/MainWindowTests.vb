@@ -327,6 +327,31 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub NuovoValore_ScrittoLentamenteArrivaIntero()
+        Dim f = avvia()
+        Try
+            Dim d = apri(f, scriviProgetto("lento.mosX"))
+            f.msStart.PerformClick()
+            Assert.True(attendi(Function() d.Variabili(0).Status = Driver.StatoEnum.Connesso))
+            Dim g = griglia(f)
+            g.Select(g.GetCellRange(1, 4))
+            ' Un tasto ogni 0,6 s (WM_CHAR, poi WM_KEYDOWN di Invio), come lo passa il ciclo dei messaggi
+            ' al controllo con il fuoco: fra l'uno e l'altro la finestra rinfresca la lista delle variabili.
+            For Each tasto In {(&H102, AscW("4"c)), (&H102, AscW("3"c)), (&H102, AscW("2"c)), (&H102, AscW("1"c)), (&H100, Keys.Enter)}
+                Dim c As Control = If(g.Editor, g)
+                Dim m = Message.Create(c.Handle, tasto.Item1, New IntPtr(tasto.Item2), IntPtr.Zero)
+                If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then c.WindowTarget.OnMessage(m)
+                Dim fino = Now.AddMilliseconds(600)
+                attendi(Function() Now > fino)
+            Next
+            Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(100) = 4321))
+        Finally
+            ModbusDevice.ModbusDevice.HoldingRegisters(100) = 1234
+            chiudi(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Simulazione_ValoriScrittiSenzaDispositivo()
         Dim f = avvia()
         Try

@@ -40,6 +40,7 @@ Namespace C1.Win.C1FlexGrid
         Private mEditor As Control
         Private mEditRow As Integer
         Private mEditCol As Integer
+        Private mEditElemento As Object
 
         Private mColRidim As Integer = -1
         Private mXRidim As Integer
@@ -425,7 +426,8 @@ Namespace C1.Win.C1FlexGrid
             If e.ListChangedType = ListChangedType.ItemChanged Then
                 Invalidate()
             Else
-                FineModifica(False)
+                ' A reset that leaves the edited row on the same item (a periodic refresh) keeps the edit going.
+                If e.ListChangedType <> ListChangedType.Reset OrElse GetItem(mEditRow) IsNot mEditElemento Then FineModifica(False)
                 AllineaRighe()
                 ' A reset, also through an empty list (a BindingSource rebound to the same list),
                 ' keeps the current item selected.
@@ -812,6 +814,7 @@ Namespace C1.Win.C1FlexGrid
             mEditor = ed
             mEditRow = row
             mEditCol = col
+            mEditElemento = GetItem(row)
             RaiseEvent SetupEditor(Me, New RowColEventArgs(row, col))
             If TypeOf ed Is TextBox Then
                 ed.Bounds = New Rectangle(rc.Left + 2, rc.Top + Math.Max(0, (rc.Height - ed.Height) \ 2), rc.Width - 4, ed.Height)
@@ -988,6 +991,11 @@ Namespace C1.Win.C1FlexGrid
                     Return KeyActionTab <> KeyActionEnum.None AndAlso (keyData And (Keys.Control Or Keys.Alt)) = 0
             End Select
             Return MyBase.IsInputKey(keyData)
+        End Function
+
+        ''' <summary>Character keys go to the cell (OnKeyPress), not to the form's mnemonics; Alt+key still does.</summary>
+        Protected Overrides Function IsInputChar(charCode As Char) As Boolean
+            Return (Not Char.IsControl(charCode) AndAlso (ModifierKeys And Keys.Alt) = 0) OrElse MyBase.IsInputChar(charCode)
         End Function
 
         Private Function ColonnaVicina(col As Integer, passo As Integer) As Integer
