@@ -166,6 +166,33 @@ Public Class DatabaseTests
     Assert.Equal({Db.Variabile.TimestampName}, disp.Variabili.Select(Function(v) v.Name))
   End Sub
 
+  ' Finestra database: il doppio clic su una riga apre le proprietà di quel campo, sull'intestazione nulla.
+  <Fact>
+  Public Sub FinestraDatabase_DoppioClicSullaRigaApreIlCampo()
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(10))
+    Dim aperta As Db.Variabile = Nothing
+    Using owner As New Windows.Forms.Form, main As New Landador.Database.Finestre.frmDatabaseMain, t As New Windows.Forms.Timer With {.Interval = 100}
+      owner.Show()
+      main.Show(owner)
+      main.TV.SelectedNode = main.GetNodoDispositivo(disp)
+      Dim g = main.grdVariabili
+      Dim doppioClic = Sub(tipo As C1.Win.C1FlexGrid.HitTestTypeEnum, riga As Integer)
+                         Dim y = Enumerable.Range(0, g.Height).First(Function(i) g.HitTest(30, i).Type = tipo AndAlso g.HitTest(30, i).Row = riga)
+                         GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 2, 30, y, 0)})
+                       End Sub
+      AddHandler t.Tick, Sub()
+                           Dim f = Windows.Forms.Application.OpenForms.OfType(Of Landador.Database.Finestre.frmVariabili)().FirstOrDefault()
+                           If f IsNot Nothing Then aperta = f.Variabile : f.Close()
+                         End Sub
+      t.Start()
+      doppioClic(C1.Win.C1FlexGrid.HitTestTypeEnum.ColumnHeader, 0)
+      Assert.Null(aperta)
+      doppioClic(C1.Win.C1FlexGrid.HitTestTypeEnum.Cell, 2)
+      main.Close()
+    End Using
+    Assert.Same(disp.Variabili(1), aperta)
+  End Sub
+
   ' Finestra di mappatura: una mappatura tolta sparisce dal progetto e i suoi capi non si passano più valori.
   <Fact>
   Public Sub Mappatura_TolteNonPassaPiuValori()

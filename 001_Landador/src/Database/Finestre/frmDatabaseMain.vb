@@ -1040,8 +1040,8 @@ Partial Public Class frmDatabaseMain
         Dim g As C1.Win.C1FlexGrid.C1FlexGrid = CType(sender, C1.Win.C1FlexGrid.C1FlexGrid)
         Dim ht As C1.Win.C1FlexGrid.HitTestInfo = g.HitTest(e.X, e.Y)
 
-        If ht.Type = C1.Win.C1FlexGrid.HitTestTypeEnum.ColumnHeader Then
-            'blocca ogni resize della colonna
+        If ht.Type = C1.Win.C1FlexGrid.HitTestTypeEnum.Cell Then
+            'blocca la modifica della cella
             e.Cancel = True
             If g Is grdVariabili Then
                 varPropertyFromRow(ht.Row)
