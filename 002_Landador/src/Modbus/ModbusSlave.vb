@@ -31,11 +31,6 @@ Namespace Modbus
 
         Public Property Port As Integer = 502
 
-        ''' <summary>
-        ''' True: ascolta solo su 127.0.0.1; False: su tutte le interfacce.
-        ''' </summary>
-        Public Property LocalOnly As Boolean = True
-
         Public ReadOnly Property MemoryAreas As MemoryAreas
             Get
                 Return mMemoryAreas
@@ -58,7 +53,7 @@ Namespace Modbus
 
         Public Sub Connect()
             If mListener IsNot Nothing Then Exit Sub
-            Dim listener As New TcpListener(If(LocalOnly, IPAddress.Loopback, IPAddress.Any), Port)
+            Dim listener As New TcpListener(IPAddress.Any, Port)
             ' Dopo uno Stop la porta torna libera anche con connessioni ancora in TIME_WAIT.
             listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
             listener.Start()
