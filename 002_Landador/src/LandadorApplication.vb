@@ -205,20 +205,20 @@ Partial Friend Class LandadorApplication
         If mVariableProjectName IsNot Nothing Then Exit Sub
         mVariableProjectName = New Driver.VarInternal("ProjectName", "Project name", False, String.Empty, Nothing, True)
         mVariableUsedTags = New Driver.VarInternal("UsedTags", "Used tags", False, 0, Nothing, True)
-        mVariableLicenseTags = New Driver.VarInternal("LicenseTags", "License tags", False, Integer.MaxValue, Nothing, True)
+        mVariableLicenseTags = New Driver.VarInternal("LicenseTags", "License tags", False, If(mLicense.Option3LicenseIsOK, Integer.MaxValue, 0), Nothing, True)
         LandadorApplicationOpc.AddTag(mVariableProjectName, Driver.Quality.Good)
         LandadorApplicationOpc.AddTag(mVariableUsedTags, Driver.Quality.Good)
         LandadorApplicationOpc.AddTag(mVariableLicenseTags, Driver.Quality.Good)
     End Sub
 
     ''' <summary>
-    ''' Aggiorna il conteggio dei punti usati; il codice non pone limiti di punti, per cui i punti
-    ''' licenziati restano illimitati (Integer.MaxValue).
+    ''' Aggiorna il conteggio dei punti usati e dei punti licenziati: illimitati (Integer.MaxValue)
+    ''' con una licenza valida, nessuno senza.
     ''' </summary>
     Public Sub UpdateVariableTags()
         If mVariableUsedTags Is Nothing Then Exit Sub
         mVariableUsedTags.Value = LandadorApplicationOpc.Count
-        mVariableLicenseTags.Value = Integer.MaxValue
+        mVariableLicenseTags.Value = If(mLicense.Option3LicenseIsOK, Integer.MaxValue, 0)
     End Sub
 
     ''' <summary>

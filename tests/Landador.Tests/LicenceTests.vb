@@ -29,6 +29,14 @@ Public Class LicenceTests
     End Function
 
     <Fact>
+    Public Sub Licenza_SenzaRegistrazioneZeroPuntiLicenziati()
+        Dim app = Applicazione.Pronta()
+        app.UpdateVariableTags()
+        Assert.False(app.License.Option3LicenseIsOK)
+        Assert.Equal(0, app.VariableLicenseTags.Value)
+    End Sub
+
+    <Fact>
     Public Sub CodiceInstallazione_SiDecodificaConBase32()
         Dim codice As String = License.CodiceInstallazione
         Dim ic As New InstallationCode(codice)
