@@ -28,6 +28,27 @@ Public Class ControlliTests
     End Sub
 
     <Fact>
+    Public Sub RegExTextBox2_HostNameAccettaIndirizziIPv4ENomiConPunti()
+        Using t As New RegExTextBox2 With {.RegExType = RegExp.Patterns.HostName}
+            For Each host As String In {"192.168.0.10", "127.0.0.1", "plc.example.lan", "plc", "\\server\share"}
+                t.Text = host
+                Assert.True(t.IsValid, host)
+            Next
+            For Each host As String In {"256.0.0.1", "10.0.0", "plc..lan", "plc lan"}
+                t.Text = host
+                Assert.False(t.IsValid, host)
+            Next
+        End Using
+        Assert.Contains("192.168.0.10", RegExp.GetErrorMessage(RegExp.Patterns.HostName))
+        Risorse.TestiCommon.Culture = New Globalization.CultureInfo("en")
+        Try
+            Assert.StartsWith("Enter a host name", RegExp.GetErrorMessage(RegExp.Patterns.HostName))
+        Finally
+            Risorse.TestiCommon.Culture = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NavigationBar_AbilitaOkApplicaENavigazione()
         Using nb As New NavigationBar
             nb.UpdateNavButtons(0, 3, True, False)

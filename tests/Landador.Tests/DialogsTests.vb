@@ -192,6 +192,31 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub Variabili_ScalaturaDecimaleNellaCulturaDellaLingua()
+        Dim f As frmMain = finestra()
+        Dim disp As Dispositivo = linea(f, "Pompa").Dispositivi(0)
+        nodo(f, "Linea", "Pompa")
+        Dim prima As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            ' Come setLanguage: l'inglese usa la cultura invariante, l'italiano it-IT.
+            For Each c In {(Globalization.CultureInfo.InvariantCulture, "12.5", "V1"), (New Globalization.CultureInfo("it-IT"), "12,5", "V2")}
+                Threading.Thread.CurrentThread.CurrentCulture = c.Item1
+                conDialogo(Of frmVariabili)(Sub() f.msAddVariabile.PerformClick(),
+                    Sub(d)
+                        d.txtNome.Text = c.Item3
+                        d.chkScalingEnabled.Checked = True
+                        d.txtScaledHigh.Text = c.Item2
+                        Assert.True(d.txtScaledHigh.IsValid, c.Item2)
+                        d.NavigationBar.btnOK.PerformClick()
+                    End Sub)
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = prima
+        End Try
+        Assert.Equal({12.5, 12.5}, disp.Variabili.Select(Function(v) v.Scaling.ScaledHigh).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub Comandi_BloccoConLeVariabiliDellAreaNonUsateDaAltri()
         Dim f As frmMain = finestra()
         Dim disp As Dispositivo = linea(f, "Pompa").Dispositivi(0)
@@ -227,6 +252,25 @@ Public Class DialogsTests
             End Sub)
         Assert.Equal(2, cmd.Lunghezza)
         Assert.Equal({"A"}, cmd.NomeVariabili.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub Comandi_NuovoSenzaLeVariabiliDiUnAltroBlocco()
+        Dim f As frmMain = finestra()
+        Dim disp As Dispositivo = linea(f, "Pompa").Dispositivi(0)
+        disp.Variabili.Add(variabile("A1", 1))
+        disp.Variabili.Add(variabile("A2", 2))
+        Dim altro As New Command
+        altro.NomeVariabili.Add("A1")
+        disp.Commands.Add(altro)
+        nodo(f, "Linea", "Pompa")
+        conDialogo(Of frmCommands)(Sub() f.msAddCommand.PerformClick(),
+            Sub(d)
+                Assert.Equal(1, d.lstVariabili.ListCount)
+                d.lstVariabili.SetSelected(0, True)
+                d.NavigationBar.btnOK.PerformClick()
+            End Sub)
+        Assert.Equal({"A2"}, disp.Commands(1).NomeVariabili.ToArray)
     End Sub
 #End Region
 

@@ -205,6 +205,33 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub Start_RifiutatoLasciaIlDriverFermo()
+        Dim f = avvia()
+        Try
+            ' Progetto nuovo senza connessioni: Start mostra l'errore e non avvia nulla.
+            rispondi(Sub(d) d.DialogResult = DialogResult.OK)
+            f.msStart.PerformClick()
+            Assert.False(mApp.DriverAvviato)
+        Finally
+            chiudi(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Posizione_LaFinestraRiapreDoveEraStata()
+        Dim f = avvia()
+        f.SetBounds(60, 50, 900, 700)
+        Application.DoEvents()
+        chiudi(f)
+        f = avvia()
+        Try
+            Assert.Equal(New Drawing.Rectangle(60, 50, 900, 700), f.Bounds)
+        Finally
+            chiudi(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ApriSalvaNuovo_IlProgettoTornaDalFile()
         Dim file = scriviProgetto("giro.mosX")
         Dim f = avvia()

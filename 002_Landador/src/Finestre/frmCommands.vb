@@ -231,6 +231,8 @@ Friend Class frmCommands
     End Sub
 
     Private Sub cancella()
+        ' A new command, too, is offered only the variables no other command holds.
+        For Each cmd2 As Command In mDispositivo.Commands : mVariabiliAltriComandi.AddRange(cmd2.NomeVariabili) : Next
         If mIsBaseZero Then
             Me.txtIndirizzoIniziale.Value = 0
         Else

@@ -65,6 +65,7 @@ Namespace Finestre
                     aggiornaMenu()
                     AggiornaGrids()
                 Catch ex As Exception
+                    .DriverAvviato = False
                     MessageBox.Show(ex.Message, "Modnet to Modbus", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 

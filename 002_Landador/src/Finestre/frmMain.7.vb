@@ -293,6 +293,7 @@ Namespace Finestre
                     Try
                         ' Without saved window settings, Windows picks the start position.
                         If .Setting.SettingsFinestra IsNot Nothing Then
+                            StartPosition = FormStartPosition.Manual
                             Impostazioni = .Setting.SettingsFinestra
                         Else
                             StartPosition = FormStartPosition.WindowsDefaultLocation

@@ -24,9 +24,9 @@ Namespace RegularExpressions
         Public Shared Function GetPattern(ByVal type As Patterns) As String
             Select Case type
                 Case Patterns.HostName
-                    Return "^((\\\\[a-zA-Z]\w*\\[a-zA-Z]\w*|[a-zA-Z]\w*))$"
+                    Return "^((\\\\[a-zA-Z]\w*\\[a-zA-Z]\w*|[a-zA-Z][\w-]*(\.[a-zA-Z0-9][\w-]*)*|((25[0-5]|2[0-4]\d|1?\d?\d)\.){3}(25[0-5]|2[0-4]\d|1?\d?\d)))$"
                 Case Patterns.RealNumber
-                    Return "^(([-+]?[0-9]+[,]?[0-9]*([eE][-+]?[0-9]+)?))$"
+                    Return "^(([-+]?[0-9]+[" & Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "]?[0-9]*([eE][-+]?[0-9]+)?))$"
                 Case Else
                     Return "^((\w{1,32}))$"
             End Select
@@ -39,10 +39,9 @@ Namespace RegularExpressions
             Dim en As Boolean = Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "en"
             Select Case type
                 Case Patterns.HostName
-                    Return If(en, "Enter a host name (letters, digits and '_') or \\server\share.",
-                                  "Inserire un nome host (lettere, cifre e '_') oppure \\server\condivisione.")
+                    Return Risorse.TestiCommon.ErroreHostName
                 Case Patterns.RealNumber
-                    Return If(en, "Enter a number (e.g. -12,5 or 1,2E+3).",
+                    Return If(en, "Enter a number (e.g. -12.5 or 1.2E+3).",
                                   "Inserire un numero (es. -12,5 oppure 1,2E+3).")
                 Case Else
                     Return If(en, "Enter from 1 to 32 characters: letters, digits or '_'.",

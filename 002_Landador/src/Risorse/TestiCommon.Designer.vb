@@ -172,6 +172,15 @@ Namespace Risorse
         End Property
         
         '''<summary>
+        '''  Cerca una stringa localizzata simile a Inserire un nome host (es. plc oppure plc.esempio.lan), un indirizzo IPv4 (es. 192.168.0.10) oppure \\server\condivisione..
+        '''</summary>
+        Friend Shared ReadOnly Property ErroreHostName() As String
+            Get
+                Return ResourceManager.GetString("ErroreHostName", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
         '''  Cerca una stringa localizzata simile a Host remoto.
         '''</summary>
         Friend Shared ReadOnly Property HostRemoto() As String
