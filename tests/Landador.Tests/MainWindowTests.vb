@@ -232,6 +232,20 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub Tray_EsciTogliePrimaLIcona()
+        Dim f = avvia()
+        Try
+            ' Lasciata al finalizzatore, l'icona bloccava l'uscita del processo.
+            Dim tolta As Boolean
+            AddHandler f.NI.Disposed, Sub() tolta = True
+            f.cmNiEsci.PerformClick()
+            Assert.True(tolta)
+        Finally
+            chiudi(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ApriSalvaNuovo_IlProgettoTornaDalFile()
         Dim file = scriviProgetto("giro.mosX")
         Dim f = avvia()

@@ -13,6 +13,9 @@ Partial Friend Class frmMain
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
             If components IsNot Nothing Then components.Dispose()
+            ' Mono's NotifyIcon does not join the container: left to its finalizer, removing the
+            ' tray icon waits at exit for an X event that no message loop reads any more.
+            NI.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub
