@@ -379,22 +379,6 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub NuovoValore_ArrivaAlDispositivo()
-        Dim f = avvia()
-        Try
-            Dim d = apri(f, scriviProgetto("scrivi.mosX"))
-            f.msStart.PerformClick()
-            Assert.True(attendi(Function() d.Variabili(0).Status = Driver.StatoEnum.Connesso))
-            griglia(f).SetData(1, 4, "4321")
-            Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(100) = 4321))
-            Assert.True(attendi(Function() CStr(griglia(f).GetData(1, 3)) = "4321"))
-        Finally
-            ModbusDevice.ModbusDevice.HoldingRegisters(100) = 1234
-            chiudi(f)
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub NuovoValore_ScrittoLentamenteArrivaIntero()
         Dim f = avvia()
         Try
@@ -413,6 +397,7 @@ Public Class MainWindowTests
                 attendi(Function() Now > fino)
             Next
             Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(100) = 4321))
+            Assert.True(attendi(Function() CStr(g.GetData(1, 3)) = "4321"))
         Finally
             ModbusDevice.ModbusDevice.HoldingRegisters(100) = 1234
             chiudi(f)
