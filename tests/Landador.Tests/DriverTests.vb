@@ -140,10 +140,15 @@ Public Class DriverTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub Tcp_RispostaDiEccezione_VariabiliInErrore()
+    ''' <summary>Anche con l'opzione file attiva, se nessun comando file è in corso.</summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Tcp_RispostaDiEccezione_VariabiliInErrore(leggeScriveFile As Boolean)
         Dim p As New Project
-        Dim d = dispositivo(connessione(p, TipiConnessione.ConnTCP, mDevice.TcpPort))
+        Dim c = connessione(p, TipiConnessione.ConnTCP, mDevice.TcpPort)
+        c.ReadWriteFile = leggeScriveFile
+        Dim d = dispositivo(c)
         Dim buona = variabile(d, 4, 101, ProtocolDataType.TYPE_INT)
         ' indirizzo 10000 e 10001: oltre la memoria del dispositivo, eccezione 02
         Dim fuori = variabile(d, 3, 10000, ProtocolDataType.TYPE_LONG)

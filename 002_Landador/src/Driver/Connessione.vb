@@ -543,10 +543,9 @@ Namespace Driver
 				Exit Sub
 			End If
 			
-			' With ReadWriteFile on, every other error ends here, even when no file command is
-			' running. The variable handling below is then skipped. A download keeps the bytes
-			' received so far.
-			If mReadWriteFile Then
+			' With ReadWriteFile on, an error during a file command ends that command here and
+			' the variable handling below is skipped. A download keeps the bytes received so far.
+			If mReadWriteFile AndAlso isFileCommand() Then
 				
 				writeError(e.Message)
 				
@@ -620,7 +619,11 @@ Namespace Driver
 					End If
 					mVariableFileCommand.Value = FileCommand.None
 					mVariableFileState.Value = FileState.ErrorTimeout
-					polling()
+					' On a connected line polling resumes here, so the retry below is skipped.
+					If mStato = StatoEnum.Connesso Then
+						polling()
+						Exit Sub
+					End If
 				End If
 			End If
 			
@@ -671,7 +674,7 @@ Namespace Driver
 						Else
 							
 							mRetry += CType(1, Short)
-							writeTrace(.testoLog("Retry N. " & mRetry.ToString))
+							.writeTrace("Retry N. " & mRetry.ToString)
 							polling()
 							
 						End If
@@ -2211,7 +2214,7 @@ Namespace Driver
 					' scaricamento file
 					' inizializzazione array file
 					mFileBytes.Clear()
-					testoLog("Start Download File n. " & mFileNumber)
+					writeTrace("Start Download File n. " & mFileNumber)
 					
 				Case FileCommand.Upload
 					' invio file
@@ -2237,7 +2240,7 @@ Namespace Driver
 						mFileBytesArray.Add(subArray)
 						s += CInt(subArray.Length)
 					Next
-					testoLog("Start Upload File n. " & mFileNumber)
+					writeTrace("Start Upload File n. " & mFileNumber)
 					
 			End Select
 			

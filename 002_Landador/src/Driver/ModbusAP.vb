@@ -387,7 +387,7 @@ Namespace Driver
             uiSend(0) = slaveAddress
             mFunctionCode = FunctionCode.WriteFileRecord
             uiSend(1) = CType(mFunctionCode, Byte)
-            uiSend(2) = &H7
+            uiSend(2) = CType(7 + recordLength * 2, Byte)
             uiSend(3) = &H6
             Dim fn As Byte() = BitConverter.GetBytes(fileNumber)
             Array.Reverse(fn)
