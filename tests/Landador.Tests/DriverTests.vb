@@ -162,6 +162,36 @@ Public Class DriverTests
         End Try
     End Sub
 
+    ''' <summary>Una connessione con l'intervallo di misura dell'uso della rete di 1500 ms.</summary>
+    Private Class ConnessioneMisuraBreve
+        Inherits Connessione
+        Public Sub New()
+            tmrUtilizzoRete.Interval = 1500
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Intervalli di misura dell'uso della rete senza comandi (l'unica variabile è disattivata):
+    ''' ognuno si chiude da sé e la sua inattività (1002 ms a ogni giro di polling a vuoto) non passa
+    ''' al successivo; prima si sommava e l'uso scendeva di un intervallo intero a ogni misura.
+    ''' </summary>
+    <Fact>
+    Public Sub UtilizzoRete_IntervalliSenzaComandi()
+        Dim p As New Project
+        Dim c As New ConnessioneMisuraBreve With {.Name = "C0", .TipoConnessione = TipiConnessione.ConnTCP,
+                                                  .HostRemoto = "127.0.0.1", .PortaRemota = mDevice.TcpPort, .WatchTime = 1}
+        p.Connessioni.Add(c)
+        variabile(dispositivo(c), 4, 1, ProtocolDataType.TYPE_INT).Attivo = False
+        p.ConnectAll()
+        Try
+            ' tre misure: al più due giri a vuoto per intervallo, uso non sotto (1500 - 2004) / 1500
+            Threading.Thread.Sleep(5000)
+            Assert.InRange(c.UtilizzoRete, -0.5, 1)
+        Finally
+            p.DisconnectAll()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(TipiConnessione.ConnComOnTcp)>
     <InlineData(TipiConnessione.ConnUDP)>

@@ -13,9 +13,8 @@ Public MustInherit Class ConnessioneBase
             'se scatta il timer registra la fine dell'intervallo di test
             mUtilizzoRete = (tmrUtilizzoRete.Interval - mTempoInattivita) / tmrUtilizzoRete.Interval
             ' Average busy time per command. For example, 9000 ms busy over 45 commands gives 200
-            ' ms. With zero commands the conversion throws and the catch swallows it, so the
-            ' counters are kept and no event is raised.
-            mTempoPerComando = CInt((tmrUtilizzoRete.Interval - mTempoInattivita) / mNumComandi)
+            ' ms. With zero commands it is 0, and the interval closes like any other.
+            mTempoPerComando = If(mNumComandi = 0, 0, CInt((tmrUtilizzoRete.Interval - mTempoInattivita) / mNumComandi))
             mTempoInattivita = 0
             mNumComandi = 0
             OnUtilizzoReteChanged()
@@ -80,8 +79,8 @@ Public MustInherit Class ConnessioneBase
     Protected Sub OnStatusChanged()
         Dim args As EventArgs = EventArgs.Empty
 
-        ' With no target, the handlers run on the calling thread.
-        If mTarget Is Nothing Then
+        ' With no target, the handlers run on the calling thread; with no handler nothing is posted.
+        If mTarget Is Nothing OrElse StatusChangedEvent Is Nothing Then
             RaiseEvent StatusChanged(Me, args)
         Else
             ' Marshals to the thread owning mTarget and returns without waiting for the handlers.
@@ -96,8 +95,8 @@ Public MustInherit Class ConnessioneBase
 
     Protected Sub OnUtilizzoReteChanged()
         Dim args As EventArgs = EventArgs.Empty
-        ' Without a target this event is never raised, unlike StatusChanged.
-        If Not mTarget Is Nothing Then
+        ' Without a target or a handler this event is never raised, unlike StatusChanged.
+        If Not mTarget Is Nothing AndAlso UtilizzoReteChangedEvent IsNot Nothing Then
             mTarget.BeginInvoke(UtilizzoReteChangedEvent, New Object() {Me, args})
         End If
     End Sub

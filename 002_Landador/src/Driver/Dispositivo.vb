@@ -153,18 +153,18 @@ Namespace Driver
         Public Event StatusChanged As EventHandler
         Public Event VarChanged As EventHandler
         ''' <summary>
-        ''' Raised only when Target is set, and always asynchronously through BeginInvoke. Handlers
-        ''' run on the Target thread after this method returns.
+        ''' Raised only when Target is set and a handler is attached, and always asynchronously
+        ''' through BeginInvoke. Handlers run on the Target thread after this method returns.
         ''' </summary>
         Protected Sub OnStatusChanged()
             Dim e As EventArgs = EventArgs.Empty
-            If mTarget IsNot Nothing Then
+            If mTarget IsNot Nothing AndAlso StatusChangedEvent IsNot Nothing Then
                 mTarget.BeginInvoke(StatusChangedEvent, New Object() {Me, e})
             End If
         End Sub
         Friend Sub OnVarChanged()
             Dim e As EventArgs = EventArgs.Empty
-            If Target IsNot Nothing Then
+            If Target IsNot Nothing AndAlso VarChangedEvent IsNot Nothing Then
                 Target.BeginInvoke(VarChangedEvent, New Object() {Me, e})
             End If
         End Sub
@@ -395,7 +395,7 @@ Namespace Driver
                     ' the wait.
                     mTmrPresenza.Interval = mWatchTime * 1000
                     mTmrPresenza.Start()
-                    writeTrace(testoLog(TestiCommon.Offline))
+                    writeTrace(TestiCommon.Offline)
                 End If
             End Set
         End Property
