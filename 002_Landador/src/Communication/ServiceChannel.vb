@@ -71,7 +71,9 @@ Public Class ServiceChannel
     ' answer this same client.
     Me.mCallback = OperationContext.Current.GetCallbackChannel(Of IServiceChannelCallback)
     Me.mContextChannel = OperationContext.Current.Channel
-    Landador.Communication.ServiceChannel.ServiceChannels.Add(Me)
+    SyncLock msServiceChannels
+      Landador.Communication.ServiceChannel.ServiceChannels.Add(Me)
+    End SyncLock
     LandadorApplication.ServiceLogger.WriteInfo(TestiCommon.ConnectEnd.FormatWith(Me.mContextChannel.SessionId), True)
   End Sub
 
@@ -160,7 +162,9 @@ Public Class ServiceChannel
     ' Clearing the WithEvents field detaches the handlers, so a later Closed event on this channel
     ' does not run this a second time.
     Me.mContextChannel = Nothing
-    Landador.Communication.ServiceChannel.ServiceChannels.Remove(Me)
+    SyncLock msServiceChannels
+      Landador.Communication.ServiceChannel.ServiceChannels.Remove(Me)
+    End SyncLock
     Me.mCallback = Nothing
   End Sub
   Private Sub mContextChannel_Closed(sender As Object, e As EventArgs) Handles mContextChannel.Closed

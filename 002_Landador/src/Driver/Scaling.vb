@@ -5,10 +5,9 @@ Public Class Scaling
     Private mParent As Variabile
 
     ''' <summary>
-    ''' Until a bound setter runs, conversions use these values rather than the 0..1000 bounds
-    ''' below.
+    ''' Until a bound setter runs, conversions use the 0..1000 to 0..1000 bounds below.
     ''' </summary>
-    Private mLT As New LinearTransformation(-500.44, 52.37, 10, 11)
+    Private mLT As New LinearTransformation(0, 1000, 0, 1000)
 
     Private mEnabled As Boolean
     Private mRowHigh As Double = 1000
