@@ -140,10 +140,15 @@ Public Class DriverTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub Tcp_RispostaDiEccezione_VariabiliInErrore()
+    ''' <summary>Anche con l'opzione file attiva, se nessun comando file è in corso.</summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Tcp_RispostaDiEccezione_VariabiliInErrore(leggeScriveFile As Boolean)
         Dim p As New Project
-        Dim d = dispositivo(connessione(p, TipiConnessione.ConnTCP, mDevice.TcpPort))
+        Dim c = connessione(p, TipiConnessione.ConnTCP, mDevice.TcpPort)
+        c.ReadWriteFile = leggeScriveFile
+        Dim d = dispositivo(c)
         Dim buona = variabile(d, 4, 101, ProtocolDataType.TYPE_INT)
         ' indirizzo 10000 e 10001: oltre la memoria del dispositivo, eccezione 02
         Dim fuori = variabile(d, 3, 10000, ProtocolDataType.TYPE_LONG)
@@ -152,6 +157,36 @@ Public Class DriverTests
             Assert.True(attendi(Function() fuori.Status = StatoEnum.Errore AndAlso buona.Status = StatoEnum.Connesso))
             Assert.True(d.CounterReadErrors >= 1UI)
             Assert.True(d.Online)
+        Finally
+            p.DisconnectAll()
+        End Try
+    End Sub
+
+    ''' <summary>Una connessione con l'intervallo di misura dell'uso della rete di 1500 ms.</summary>
+    Private Class ConnessioneMisuraBreve
+        Inherits Connessione
+        Public Sub New()
+            tmrUtilizzoRete.Interval = 1500
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Intervalli di misura dell'uso della rete senza comandi (l'unica variabile è disattivata):
+    ''' ognuno si chiude da sé e la sua inattività (1002 ms a ogni giro di polling a vuoto) non passa
+    ''' al successivo; prima si sommava e l'uso scendeva di un intervallo intero a ogni misura.
+    ''' </summary>
+    <Fact>
+    Public Sub UtilizzoRete_IntervalliSenzaComandi()
+        Dim p As New Project
+        Dim c As New ConnessioneMisuraBreve With {.Name = "C0", .TipoConnessione = TipiConnessione.ConnTCP,
+                                                  .HostRemoto = "127.0.0.1", .PortaRemota = mDevice.TcpPort, .WatchTime = 1}
+        p.Connessioni.Add(c)
+        variabile(dispositivo(c), 4, 1, ProtocolDataType.TYPE_INT).Attivo = False
+        p.ConnectAll()
+        Try
+            ' tre misure: al più due giri a vuoto per intervallo, uso non sotto (1500 - 2004) / 1500
+            Threading.Thread.Sleep(5000)
+            Assert.InRange(c.UtilizzoRete, -0.5, 1)
         Finally
             p.DisconnectAll()
         End Try
