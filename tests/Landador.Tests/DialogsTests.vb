@@ -85,12 +85,14 @@ Public Class DialogsTests
                     d.cmbTipoConnessione.SelectedIndex = t
                     d.txtRemoteHost.Text = "localhost"
                     d.txtRemotePort.Value = 1502 + t
+                    d.chkReadWriteFile.Checked = (t = 3)
                     d.NavigationBar.btnOK.PerformClick()
                 End Sub)
         Next
         Assert.Equal(nomi, app.Progetto.Connessioni.Select(Function(c) c.Name).ToArray)
         Assert.Equal({0, 1, 2, 3}, app.Progetto.Connessioni.Select(Function(c) CInt(c.TipoConnessione)).ToArray)
         Assert.Equal(1503, app.Progetto.Connessioni(1).PortaRemota)
+        Assert.Equal({False, False, False, True}, app.Progetto.Connessioni.Select(Function(c) c.ReadWriteFile).ToArray)
         Assert.Equal(nomi, f.TV.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
 
         ' Con la comunicazione avviata il nome resta, la descrizione cambia.

@@ -198,6 +198,7 @@ Friend Class frmConnessioni
                 cmbStopBits.Enabled = False
                 cmbParità.Enabled = False
                 chkReadWriteFile.Enabled = False
+                txtReadIntervalTimeout.Enabled = False
             Else
                 'Porta COM
                 For c = 1 To MAX_PORT_NUM
@@ -405,7 +406,7 @@ Friend Class frmConnessioni
             'ReadIntervalTimeout
             .ReadIntervalTimeout = CInt(txtReadIntervalTimeout.Value)
             'Lettura e scrittura del database
-            .ReadWriteFile = False
+            .ReadWriteFile = chkReadWriteFile.Checked
         End With
         'Restituisco la connessione
         Return c
