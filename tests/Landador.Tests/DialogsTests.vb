@@ -191,6 +191,15 @@ Public Class DialogsTests
         Assert.Equal(6, disp.Variabili(1).Indirizzo)
         Assert.Equal(100.0, disp.Variabili(1).Scaling.ScaledHigh)
         Assert.Equal({"Portata"}, cmd.NomeVariabili.ToArray)
+
+        ' Da un intero a una variabile di bit: il suo bit resta dopo il cambio di tipo dato.
+        disp.Variabili.Add(variabile("Allarme", 7, tipo:=ProtocolDataType.TYPE_BOOLEAN, bit:=5))
+        conDialogo(Of frmVariabili)(Sub() Call New frmVariabili(app, f.GetNodoDispositivo(disp), disp.Variabili(0)).ShowDialog(f),
+            Sub(d)
+                d.NavigationBar.btnLast.PerformClick()
+                Assert.Equal(5, d.cmbBit.SelectedIndex)
+                d.NavigationBar.btnCancel.PerformClick()
+            End Sub)
     End Sub
 
     <Fact>

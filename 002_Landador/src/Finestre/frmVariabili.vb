@@ -545,8 +545,9 @@ Friend Class frmVariabili
             SetValue(txtIndirizzo, v.Indirizzo)
 
         End If
-        cmbBit.SelectedIndex = v.Bit
+        ' The data type first: a change of it runs checkBit, which resets the bit.
         cmbTipoDati.SelectedValue = v.TipoDati
+        cmbBit.SelectedIndex = v.Bit
         SetValue(txtRefreshTime, v.RefreshTime)
         chkAttivo.Checked = v.Attivo
         chkSoloInScrittura.Checked = v.SoloInScrittura
