@@ -237,6 +237,9 @@ Public Class DialogsTests
         nodo(f, "Linea", "Pompa")
         conDialogo(Of frmCommands)(Sub() f.msAddCommand.PerformClick(),
             Sub(d)
+                ' All'ultimo indirizzo la lunghezza massima è 1; tornando in basso torna a 127.
+                d.txtIndirizzoIniziale.Value = 65536
+                Assert.Equal(1D, d.txtLunghezza.Maximum)
                 d.txtIndirizzoIniziale.Value = 1
                 d.txtLunghezza.Value = 10
                 Assert.Equal(3, d.lstVariabili.ListCount)

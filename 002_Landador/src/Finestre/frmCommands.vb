@@ -323,10 +323,12 @@ Friend Class frmCommands
             Dim numCo As Integer = 65536
             If mIsBaseZero Then numCo -= 1
             ' Once the start is within 127 of the top of the range, the length is capped so the
-            ' block cannot pass the last address. With base 1 (numCo 65536) and start 65500, the
-            ' maximum length becomes 36 and the end is 65535.
+            ' block cannot pass the last address; lower starts get the full 127 back. With base 1
+            ' (numCo 65536) and start 65500, the maximum length becomes 37 and the end is 65536.
             If indMin > numCo - 127 Then
-                Me.txtLunghezza.Maximum = numCo - indMin
+                Me.txtLunghezza.Maximum = numCo - indMin + 1
+            Else
+                Me.txtLunghezza.Maximum = 127
             End If
             Dim indMax As Integer = indMin + Me.txtLunghezza.IntegerValue - 1
 
