@@ -105,6 +105,42 @@ Public Class GatewayTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' frmModbusMapping: un booleano e tre interi trascinati sul registro 1 vanno a 1.0, 2, 3 e 4,
+    ''' senza buchi; il registro 3 mappato prima è sostituito, la variabile del registro 5 resta.
+    ''' </summary>
+    <Fact>
+    Public Sub Trascinamento_BooleanoEInteriSenzaBuchi()
+        Dim app = Applicazione.Pronta()
+        Dim prima = app.Progetto
+        app.Progetto = progetto(1502)
+        Try
+            Dim disp = app.Progetto.Connessioni(0).Dispositivi(0)
+            disp.Variabili.Insert(0, New Variabile With {.Name = "Allarme", .Tipo = ProtocolArea.OutputRegister, .Indirizzo = 1, .Datatype = ProtocolDataType.TYPE_BOOLEAN})
+            For Each nome In {"Portata", "Pressione"}
+                disp.Variabili.Add(New Variabile With {.Name = nome, .Tipo = ProtocolArea.OutputRegister, .Indirizzo = 3, .Datatype = ProtocolDataType.TYPE_INT})
+            Next
+            Dim vars = disp.Variabili.Cast(Of Variabile).ToList()
+            Dim area = app.Progetto.Slaves(0).MemoryAreas(0)
+            area.Variables.Add(New Variable With {.Name = "x", .AddressBase1 = 5, .DataType = ModbusSlaveDataType.TYPE_INT})
+            Using owner As New Windows.Forms.Form(), f As New Landador.Finestre.frmModbusMapping(app)
+                ' Il renderer delle barre, come lo imposta la finestra principale.
+                Landador.Controlli.Renderer.Utils.SetManagerRenderer(Landador.Controlli.Renderer.Utils.RendererType.Office_2007)
+                owner.Show()
+                f.Show(owner)
+                Dim grd = f.ModbusSlave.Controls.OfType(Of Windows.Forms.DataGridView)().Single()
+                Dim p = grd.PointToScreen(grd.GetRowDisplayRectangle(0, False).Location + New Drawing.Size(5, 5))
+                Dim rilascio As New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(vars), 0, p.X, p.Y, Windows.Forms.DragDropEffects.Move, Windows.Forms.DragDropEffects.Move)
+                GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grd, {rilascio})
+            End Using
+            Assert.Equal({"5.-1", "1.0", "2.-1", "3.-1", "4.-1"}, area.Variables.Select(Function(v) $"{v.AddressBase1}.{v.Bit}"))
+            Assert.Equal(4, app.Progetto.Mappings.Count)
+        Finally
+            app.Progetto.Dispose()
+            app.Progetto = prima
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Mappature_SalvateERicaricate()
         Dim nomeFile = Path.Combine(Path.GetTempPath(), "landador-" & System.Guid.NewGuid().ToString("N") & ".mosX")

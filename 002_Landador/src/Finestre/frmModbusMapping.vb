@@ -131,6 +131,7 @@ Friend Class frmModbusMapping
                     AreaFilled = False
                     newNumeroElementi = newNumeroElementi + DriverVariable.NumeroElementi
                     If newOffset > 0 Then newNumeroElementi = newNumeroElementi + 1
+                    newOffset = 0
                 End If
             Next
         Else
@@ -145,7 +146,7 @@ Friend Class frmModbusMapping
         ok = False
 
         For Each DriverVariable In variabili
-            ' Once set, ok is never cleared again in this loop.
+            ' ok is True while the last variable was a boolean in a register not yet full.
             If ok = True Then
                 If Not DriverVariable.TipoDati = Driver.ProtocolDataType.TYPE_BOOLEAN Then
                     '  se il tipo dati della variabile trascinata
@@ -155,6 +156,7 @@ Friend Class frmModbusMapping
                     ' altrimenti passo al prossimo registro modbus
                     startBitIndex = 0
                     startIndex = CType(startIndex + 1US, UShort)
+                    ok = False
                 End If
             End If
 
@@ -176,6 +178,7 @@ Friend Class frmModbusMapping
                     If startBitIndex = 16 Then
                         startBitIndex = 0
                         startIndex = CType(startIndex + 1US, UShort)
+                        ok = False
                     Else
                         'se sono qui ho scritto una variabile boolean nell'indirizzo startindex
                         ok = True
