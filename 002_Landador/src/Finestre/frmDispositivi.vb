@@ -202,6 +202,7 @@ Friend Class frmDispositivi
             .Retries = Integer.Parse(cmbMaxRetries.SelectedItem.ToString)
             .Timeout = txtTimeout.Value
             .WatchTime = txtWatchTime.Value
+            txtMaxByteData.Value = (CInt(txtMaxByteData.Value) \ 2) * 2
             .MaxByteData = txtMaxByteData.Value
             .Attivo = chkAttivo.Checked
             .Description = txtDescrizione.Text
