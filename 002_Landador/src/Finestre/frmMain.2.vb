@@ -247,6 +247,7 @@ Partial Friend Class frmMain
     Private Sub msStrumentiOpzioni_Click(ByVal sender As Object, ByVal e As EventArgs) Handles msStrumentiOpzioni.Click
         Dim opzioni As New frmOpzioni(mLandadorApplication)
         opzioni.ShowDialog(Me)
+        opzioni.Dispose()
         ' for update time in list.
         updateDateTimeFormat()
         ' Addresses in the grids take the new hex and zero-based options at once.

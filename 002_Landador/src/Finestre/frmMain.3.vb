@@ -282,6 +282,7 @@ Partial Friend Class frmMain
         End If
 
         f.ShowDialog(Me)
+        f.Dispose()
         ' Refreshes the bound grid so items added in the dialog appear. False means the item
         ' schema did not change, only the values.
         Me.bsVariabile.ResetBindings(False)
@@ -347,6 +348,7 @@ Partial Friend Class frmMain
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 fileApri(.FileName)
             End If
+            .Dispose()
         End With
     End Sub
 

@@ -51,6 +51,7 @@ Friend Class frmMsgCopia
         With form
             .Init(var, compatible)
             .ShowDialog(owner)
+            .Dispose()
         End With
 
         Return form.ReturnValue
