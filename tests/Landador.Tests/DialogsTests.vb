@@ -85,12 +85,14 @@ Public Class DialogsTests
                     d.cmbTipoConnessione.SelectedIndex = t
                     d.txtRemoteHost.Text = "localhost"
                     d.txtRemotePort.Value = 1502 + t
+                    d.chkReadWriteFile.Checked = (t = 3)
                     d.NavigationBar.btnOK.PerformClick()
                 End Sub)
         Next
         Assert.Equal(nomi, app.Progetto.Connessioni.Select(Function(c) c.Name).ToArray)
         Assert.Equal({0, 1, 2, 3}, app.Progetto.Connessioni.Select(Function(c) CInt(c.TipoConnessione)).ToArray)
         Assert.Equal(1503, app.Progetto.Connessioni(1).PortaRemota)
+        Assert.Equal({False, False, False, True}, app.Progetto.Connessioni.Select(Function(c) c.ReadWriteFile).ToArray)
         Assert.Equal(nomi, f.TV.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
 
         ' Con la comunicazione avviata il nome resta, la descrizione cambia.
@@ -189,6 +191,15 @@ Public Class DialogsTests
         Assert.Equal(6, disp.Variabili(1).Indirizzo)
         Assert.Equal(100.0, disp.Variabili(1).Scaling.ScaledHigh)
         Assert.Equal({"Portata"}, cmd.NomeVariabili.ToArray)
+
+        ' Da un intero a una variabile di bit: il suo bit resta dopo il cambio di tipo dato.
+        disp.Variabili.Add(variabile("Allarme", 7, tipo:=ProtocolDataType.TYPE_BOOLEAN, bit:=5))
+        conDialogo(Of frmVariabili)(Sub() Call New frmVariabili(app, f.GetNodoDispositivo(disp), disp.Variabili(0)).ShowDialog(f),
+            Sub(d)
+                d.NavigationBar.btnLast.PerformClick()
+                Assert.Equal(5, d.cmbBit.SelectedIndex)
+                d.NavigationBar.btnCancel.PerformClick()
+            End Sub)
     End Sub
 
     <Fact>
@@ -226,6 +237,9 @@ Public Class DialogsTests
         nodo(f, "Linea", "Pompa")
         conDialogo(Of frmCommands)(Sub() f.msAddCommand.PerformClick(),
             Sub(d)
+                ' All'ultimo indirizzo la lunghezza massima è 1; tornando in basso torna a 127.
+                d.txtIndirizzoIniziale.Value = 65536
+                Assert.Equal(1D, d.txtLunghezza.Maximum)
                 d.txtIndirizzoIniziale.Value = 1
                 d.txtLunghezza.Value = 10
                 Assert.Equal(3, d.lstVariabili.ListCount)
