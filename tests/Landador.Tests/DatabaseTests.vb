@@ -250,15 +250,43 @@ Public Class DatabaseTests
     Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(20) = 77))
   End Sub
 
-  ' Connessione fallita: DatabaseError (nel log) e nuovi tentativi ogni WatchTime finché il database non c'è.
-  <Fact>
-  Public Sub ConnessioneFallita_SollevaDatabaseErrorERiprova()
-    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
+  ' Connessione fallita: DatabaseError (nel log) e nuovi tentativi ogni WatchTime finché il database non c'è,
+  ' anche dove il provider non segnala la chiusura (PostgreSQL).
+  <Theory>
+  <InlineData(Db.DatabaseTypes.MySql, MARIADB)>
+  <InlineData(Db.DatabaseTypes.PostgreSQL, POSTGRESQL)>
+  Public Sub ConnessioneFallita_SollevaDatabaseErrorERiprova(ByVal tipo As Db.DatabaseTypes, ByVal stringa As String)
+    Dim disp = tabella(tipo, stringa.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
     Dim errori As Integer
     AddHandler disp.Connessione.DataLayer.DatabaseError, Sub(s, e) errori += 1
     avvia(tabellePrima:=False)
     Assert.True(attendi(Function() errori >= 2))
     Assert.Equal(Db.StatoEnum.Errore, disp.Connessione.Status)
+  End Sub
+
+  ' Stop durante un campione (la tabella bloccata da un'altra connessione lo trattiene): la disconnessione
+  ' attende che finisca, il campione è scritto e la connessione resta Disconnesso, senza errori.
+  <Fact>
+  Public Sub Arresto_DuranteUnCampioneLoLasciaFinire()
+    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB, variabiliDiCampo(10))
+    avvia()
+    Using dl = lettore(disp.Connessione), processi = lettore(disp.Connessione)
+      Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count > 0), dl.LastError)
+      Dim righe = leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count
+      leggi(dl, $"LOCK TABLES [{mTabella}] WRITE")
+      Assert.True(attendi(Function() leggi(processi, "SELECT INFO FROM information_schema.PROCESSLIST WHERE INFO LIKE 'INSERT%'").Rows.Count = 1))
+      Dim sblocco As New Threading.Thread(Sub()
+                                              Threading.Thread.Sleep(1000)
+                                              leggi(dl, "UNLOCK TABLES")
+                                            End Sub)
+      sblocco.Start()
+      mApp.DriverAvviato = False
+      disp.Connessione.Disconnetti()
+      sblocco.Join()
+      Threading.Thread.Sleep(500)
+      Assert.Equal(Db.StatoEnum.Disconnesso, disp.Connessione.Status)
+      Assert.Equal(righe + 1, leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count)
+    End Using
   End Sub
 
   ' Senza la licenza database (Reg.License la rifiuta) si scrivono i 100 campioni demo e poi nessuno.

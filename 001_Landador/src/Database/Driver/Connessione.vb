@@ -39,7 +39,7 @@ Namespace Database.Driver
     Protected Sub OnStatusChanged()
       Dim oArgs As EventArgs = EventArgs.Empty
 
-      If mTarget Is Nothing Then
+      If mTarget Is Nothing OrElse StatusChangedEvent Is Nothing Then
         RaiseEvent StatusChanged(Me, oArgs)
         Return
       End If
@@ -335,7 +335,12 @@ Namespace Database.Driver
           DataLayer.Open()
         Catch ex As Exception
           Status = StatoEnum.Errore
-          ' It returns without creating tables or starting device timers.
+          ' It returns without creating tables or starting device timers; while the driver runs
+          ' the attempt is repeated after WatchTime (not every provider reports a Closed state).
+          If LandadorApplication.DriverAvviato Then
+            tmrErrore.Interval = WatchTime * 1000
+            tmrErrore.Start()
+          End If
           Exit Sub
         End Try
       Else
@@ -368,7 +373,7 @@ Namespace Database.Driver
       ' Device sync timers are stopped before the data layer is disposed. mStato is written
       ' directly here; the public Status below then raises the event and propagates outside the
       ' lock.
-      SyncLock (Me)
+      SyncLock mSyncLock
         For Each obj In mDispositivi
           obj.StopSyncTimer()
         Next
@@ -493,8 +498,9 @@ Namespace Database.Driver
         Exit Sub
       End Try
 
-      Dim DL As DataLayer = DataLayer
+      Dim DL As DataLayer
       SyncLock mSyncLock
+        DL = DataLayer
         If Not DL.Connected Then DL.Open()
       End SyncLock
 

@@ -47,7 +47,7 @@ Namespace Database.Driver
 		Private Sub OnNotifyPropertyChanged(ByVal info As String)
 			Dim args As New PropertyChangedEventArgs(info)
 			' With a Target set, handlers run asynchronously on its thread through BeginInvoke.
-			If Target Is Nothing Then
+			If Target Is Nothing OrElse PropertyChangedEvent Is Nothing Then
 				RaiseEvent PropertyChanged(Me, args)
 			Else
 				Target.BeginInvoke(PropertyChangedEvent, New Object() {Me, args})
@@ -58,7 +58,7 @@ Namespace Database.Driver
 		Public Event VarChanged(ByVal sender As Object, ByVal e As EventArgs)
 		Friend Sub OnVarChanged()
 			Dim args As New EventArgs
-			If Target Is Nothing Then
+			If Target Is Nothing OrElse VarChangedEvent Is Nothing Then
 				RaiseEvent VarChanged(Me, args)
 			Else
 				Target.BeginInvoke(VarChangedEvent, New Object() {Me, args})

@@ -119,7 +119,7 @@ Namespace Database.Driver
         ''' </summary>
         Friend Sub OnVarChanged()
             Dim newEvt As New EventArgs()
-            If mParent.Target Is Nothing Then
+            If mParent.Target Is Nothing OrElse VarChangedEvent Is Nothing Then
                 RaiseEvent VarChanged(Me, newEvt)
             Else
                 mParent.Target.BeginInvoke(VarChangedEvent, New Object() {Me, newEvt})
