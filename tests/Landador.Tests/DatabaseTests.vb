@@ -213,6 +213,39 @@ Public Class DatabaseTests
     Assert.Null(m.Map2.MappedVar)
   End Sub
 
+  ' Finestra di mappatura, rilasci fuori dalle righe: righe spostate sull'intestazione o oltre l'ultima riga
+  ' restano dove sono; variabili di campo rilasciate sull'ultima riga mappano solo le righe che ci sono.
+  <Fact>
+  Public Sub Mappatura_RilascioFuoriDalleRigheNonPerdeMappature()
+    Dim campo = variabiliDiCampo(50, 51)
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, campo)
+    Dim mappe = mApp.Progetto.DatabaseProject.DictionaryVars
+    Landador.Controlli.Renderer.Utils.SetManagerRenderer(Landador.Controlli.Renderer.Utils.RendererType.Office_2007)
+    Using owner As New Windows.Forms.Form, frm As New Landador.Finestre.frmDatabaseMapping(mApp)
+      owner.Show()
+      frm.Show(owner)
+      Dim g = frm.ctlDatabase.grd
+      Dim rilascia = Sub(dati As Object, riga As Integer)
+                       Dim y = Enumerable.Range(0, g.Height).First(Function(i) g.HitTest(30, i).Row = riga)
+                       Dim p = g.PointToScreen(New Drawing.Point(30, y))
+                       GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(dati), 0, p.X, p.Y, Windows.Forms.DragDropEffects.Move, Windows.Forms.DragDropEffects.Move)})
+                     End Sub
+      g.Rows(1).Selected = True
+      g.Rows(2).Selected = True
+      rilascia("InternalDrop", 0)
+      rilascia("InternalDrop", 2)
+      Assert.Equal("FIELD.DEV.HR50", mappe(disp.Variabili(1)).Map1.ParametersToString)
+      Assert.Equal("FIELD.DEV.HR51", mappe(disp.Variabili(2)).Map1.ParametersToString)
+      rilascia(campo, 2)
+      frm.Close()
+    End Using
+    ' L'albero di campo della finestra lega connessione e dispositivo a FormMain, qui forse già chiusa da un altro test.
+    mApp.Progetto.Connessioni(0).Target = Nothing
+    mApp.Progetto.Connessioni(0).Dispositivi(0).Target = Nothing
+    Assert.Equal("FIELD.DEV.HR50", mappe(disp.Variabili(2)).Map1.ParametersToString)
+    Assert.Equal(2, mApp.Progetto.DatabaseMappings.Count)
+  End Sub
+
   ' Tabella a trigger: un campione sul fronte di salita della variabile di trigger (il primo valore letto non conta).
   <Fact>
   Public Sub Trigger_ScriveSulFronteDiSalita()

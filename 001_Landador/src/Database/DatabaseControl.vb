@@ -117,18 +117,16 @@ Public Class DatabaseControl
 
     ''' <summary>
     ''' Clears the mappings of numeroVariabili consecutive rows starting at mMouseRow. Rows without
-    ''' a variable are skipped.
+    ''' a variable, the header and rows past the last one are skipped.
     ''' </summary>
     Public Sub EliminaVariabili(numeroVariabili As Integer)
         Dim i As Integer = mMouseRow
         For y As Integer = 0 To numeroVariabili - 1
-            With grd.Rows(i)
-                Dim v As Object = .UserData
-                If v IsNot Nothing Then
-                    Dim variabile As Variabile = DirectCast(v, Variabile)
-                    eliminaVariabile(variabile)
-                End If
-            End With
+            Dim v As Object = getVarFromRow(i)
+            If v IsNot Nothing Then
+                Dim variabile As Variabile = DirectCast(v, Variabile)
+                eliminaVariabile(variabile)
+            End If
             i += 1
         Next
     End Sub
@@ -364,6 +362,7 @@ Public Class DatabaseControl
     Private Sub grd_MouseUp(sender As Object, e As MouseEventArgs) Handles grd.MouseUp
         ' stop checking drag
         If mCheckingDrag Then
+            mCheckingDrag = False
             Dim rowIdx As Integer = grd.MouseRow
             ' if CTRL or SHIFT is down, don't let grid process MouseUp
             ' (which clears it's selection)
@@ -399,6 +398,9 @@ Public Class DatabaseControl
     ''' </summary>
     Private Sub dragDropVar()
         Dim i As Integer = mMouseRow
+        ' A drop on the header or below the last row, or one whose rows would run past the last
+        ' row, moves nothing: the sources keep their mappings.
+        If getVarFromRow(i) Is Nothing OrElse getVarFromRow(i + grd.Rows.Selected.Count - 1) Is Nothing Then Return
 
         Dim mappatura As Dictionary(Of Variabile, Mapping.Mapping) = New Dictionary(Of Variabile, Mapping.Mapping)
         Dim vars As List(Of Variabile) = New List(Of Variabile)
