@@ -246,6 +246,28 @@ Public Class DatabaseTests
     Assert.Equal(2, mApp.Progetto.DatabaseMappings.Count)
   End Sub
 
+  ' Finestra database, menu Modifica sulla griglia dei campi: la riga 1 di una tabella a due vie (ID) non si
+  ' può togliere, come il Timestamp delle altre; Proprietà sulla griglia vuota di una connessione non fa nulla.
+  <Fact>
+  Public Sub FinestraDatabase_MenuModificaSullaGrigliaDeiCampi()
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(10), dueVie:=True)
+    Using owner As New Windows.Forms.Form, main As New Landador.Database.Finestre.frmDatabaseMain
+      owner.Show()
+      main.Show(owner)
+      main.TabControl.SelectedTab = main.tpVariabili
+      Dim g = main.grdVariabili
+      Dim clic = Sub(y As Integer) GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 30, y, 0)})
+      main.TV.SelectedNode = main.GetNodoDispositivo(disp)
+      clic(Enumerable.Range(0, g.Height).First(Function(i) g.HitTest(30, i).Type = C1.Win.C1FlexGrid.HitTestTypeEnum.Cell AndAlso g.HitTest(30, i).Row = 1))
+      Assert.Same(g, main.ActiveControl)
+      Assert.False(main.msEditElimina.Enabled)
+      main.TV.SelectedNode = main.GetNodoConnessione(disp.Connessione)
+      clic(g.Height - 5)
+      main.msEditProprietà.PerformClick()
+      main.Close()
+    End Using
+  End Sub
+
   ' Tabella a trigger: un campione sul fronte di salita della variabile di trigger (il primo valore letto non conta).
   <Fact>
   Public Sub Trigger_ScriveSulFronteDiSalita()

@@ -269,6 +269,7 @@ Partial Public Class frmDatabaseMain
         'prepara ed apre la finestra new connessione
         Dim fc As New frmConnessioni
         fc.ShowDialog(Me)
+        fc.Dispose()
     End Sub
 
     Private Sub msAddDispositivo_Click(ByVal sender As System.Object, _
@@ -298,6 +299,7 @@ Partial Public Class frmDatabaseMain
         If fd.NodoDispositivo IsNot Nothing Then
             TV.SelectedNode = fd.NodoDispositivo   'causa l'aggiornamento dei grids con nuovo device (lento)
         End If
+        fd.Dispose()
     End Sub
 
     Private Sub msAddVariabile_Click(ByVal sender As System.Object, _
@@ -366,13 +368,14 @@ Partial Public Class frmDatabaseMain
                                  Handles msEditProprietà.Click
 
         ' The connection and device grids reuse the tree's properties, relying on MouseDown having
-        ' synced the tree selection.
+        ' synced the tree selection. The variable grid needs a selected row (it is empty while a
+        ' connection is selected).
         If Me.ActiveControl Is TV Then
             TV_Proprietà()
             Exit Sub
         End If
         If Me.ActiveControl Is grdVariabili Then
-            varPropertyFromRow(grdVariabili.Selection.TopRow)
+            If grdVariabili.Selection.IsValid Then varPropertyFromRow(grdVariabili.Selection.TopRow)
             Exit Sub
         End If
         If Me.ActiveControl Is grdConnessioni Then
@@ -759,6 +762,7 @@ Partial Public Class frmDatabaseMain
             If df.NodoConnessione IsNot Nothing Then
                 TV.SelectedNode = df.NodoConnessione
             End If
+            df.Dispose()
         Else
             ' Device properties need the parent connection node as well as the device node.
             Dim df As New frmDispositivi(CType(n.Parent, NodoConnessione), CType(n, NodoDispositivo))
@@ -768,6 +772,7 @@ Partial Public Class frmDatabaseMain
             If df.NodoDispositivo IsNot Nothing Then
                 TV.SelectedNode = df.NodoDispositivo
             End If
+            df.Dispose()
         End If
 
 
@@ -1553,19 +1558,15 @@ Partial Public Class frmDatabaseMain
                 If selezionato AndAlso Me.ActiveControl Is grdVariabili Then
                     'seleziona l'offset
                     Dim r As C1.Win.C1FlexGrid.CellRange = grdVariabili.Selection
-                    Dim nBidir As Integer
-                    ' When the device is not bidirectional, nBidir is 1 and the first variable row
-                    ' (row 1) stays fixed. It can't be deleted, and no row may move up into it.
-                    If CType(grdVariabili.Rows(r.TopRow).DataSource, Variabile).Dispositivo.BidirectionalUpdate Then
-                        nBidir = 0
-                    Else
-                        nBidir = 1
-                    End If
+                    ' nBidir is 1 for every device: the first variable row (row 1) holds the table's
+                    ' key, Timestamp or, when the device is bidirectional, ID, and stays fixed. It
+                    ' can't be deleted, and no row may move up into it.
+                    Dim nBidir As Integer = 1
 
                     'stabilisce se si può eseguire lo shift
                     abilItem = (r.IsValid AndAlso r.TopRow > nBidir)
-                    ' Moving up needs a row above the selection that may itself move. For a
-                    ' non-bidirectional device the top row must be 3 or more.
+                    ' Moving up needs a row above the selection that may itself move, so the top row
+                    ' must be 3 or more.
                     Dim muoviSu As Boolean = (r.IsValid AndAlso r.TopRow > (1 + nBidir))
                     ' Moving down needs a row below the selection, so BottomRow must be under the
                     ' last row.
@@ -1712,7 +1713,7 @@ Partial Public Class frmDatabaseMain
 
 
             r = Nothing
-            bsVariabile.ResetBindings(False)
+            resetBindingsVariabili()
             .Select(.GetCellRange(i + 1, 1, i + l, 1))
         End With
         mLandadorApplication.Modificato = True

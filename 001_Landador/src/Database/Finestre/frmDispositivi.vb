@@ -262,6 +262,7 @@ Public Class frmDispositivi
             cmbCampSuTrigger.Enabled = False
             cmbTriggerMode.Enabled = False
             chkBidirectionalUpdate.Enabled = False
+            cmbBidirectionalUpdate.Enabled = False
         End If
     End Sub
 
