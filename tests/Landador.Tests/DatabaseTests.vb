@@ -213,6 +213,61 @@ Public Class DatabaseTests
     Assert.Null(m.Map2.MappedVar)
   End Sub
 
+  ' Finestra di mappatura, rilasci fuori dalle righe: righe spostate sull'intestazione o oltre l'ultima riga
+  ' restano dove sono; variabili di campo rilasciate sull'ultima riga mappano solo le righe che ci sono.
+  <Fact>
+  Public Sub Mappatura_RilascioFuoriDalleRigheNonPerdeMappature()
+    Dim campo = variabiliDiCampo(50, 51)
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, campo)
+    Dim mappe = mApp.Progetto.DatabaseProject.DictionaryVars
+    Landador.Controlli.Renderer.Utils.SetManagerRenderer(Landador.Controlli.Renderer.Utils.RendererType.Office_2007)
+    Using owner As New Windows.Forms.Form, frm As New Landador.Finestre.frmDatabaseMapping(mApp)
+      owner.Show()
+      frm.Show(owner)
+      Dim g = frm.ctlDatabase.grd
+      Dim rilascia = Sub(dati As Object, riga As Integer)
+                       Dim y = Enumerable.Range(0, g.Height).First(Function(i) g.HitTest(30, i).Row = riga)
+                       Dim p = g.PointToScreen(New Drawing.Point(30, y))
+                       GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(dati), 0, p.X, p.Y, Windows.Forms.DragDropEffects.Move, Windows.Forms.DragDropEffects.Move)})
+                     End Sub
+      g.Rows(1).Selected = True
+      g.Rows(2).Selected = True
+      rilascia("InternalDrop", 0)
+      rilascia("InternalDrop", 2)
+      Assert.Equal("FIELD.DEV.HR50", mappe(disp.Variabili(1)).Map1.ParametersToString)
+      Assert.Equal("FIELD.DEV.HR51", mappe(disp.Variabili(2)).Map1.ParametersToString)
+      rilascia(campo, 2)
+      frm.Close()
+    End Using
+    ' L'albero di campo della finestra lega connessione e dispositivo a FormMain, qui forse già chiusa da un altro test.
+    mApp.Progetto.Connessioni(0).Target = Nothing
+    mApp.Progetto.Connessioni(0).Dispositivi(0).Target = Nothing
+    Assert.Equal("FIELD.DEV.HR50", mappe(disp.Variabili(2)).Map1.ParametersToString)
+    Assert.Equal(2, mApp.Progetto.DatabaseMappings.Count)
+  End Sub
+
+  ' Finestra database, menu Modifica sulla griglia dei campi: la riga 1 di una tabella a due vie (ID) non si
+  ' può togliere, come il Timestamp delle altre; Proprietà sulla griglia vuota di una connessione non fa nulla.
+  <Fact>
+  Public Sub FinestraDatabase_MenuModificaSullaGrigliaDeiCampi()
+    Dim disp = tabella(Db.DatabaseTypes.TextFile, "Data Source=" & mCartella, variabiliDiCampo(10), dueVie:=True)
+    Using owner As New Windows.Forms.Form, main As New Landador.Database.Finestre.frmDatabaseMain
+      owner.Show()
+      main.Show(owner)
+      main.TabControl.SelectedTab = main.tpVariabili
+      Dim g = main.grdVariabili
+      Dim clic = Sub(y As Integer) GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 30, y, 0)})
+      main.TV.SelectedNode = main.GetNodoDispositivo(disp)
+      clic(Enumerable.Range(0, g.Height).First(Function(i) g.HitTest(30, i).Type = C1.Win.C1FlexGrid.HitTestTypeEnum.Cell AndAlso g.HitTest(30, i).Row = 1))
+      Assert.Same(g, main.ActiveControl)
+      Assert.False(main.msEditElimina.Enabled)
+      main.TV.SelectedNode = main.GetNodoConnessione(disp.Connessione)
+      clic(g.Height - 5)
+      main.msEditProprietà.PerformClick()
+      main.Close()
+    End Using
+  End Sub
+
   ' Tabella a trigger: un campione sul fronte di salita della variabile di trigger (il primo valore letto non conta).
   <Fact>
   Public Sub Trigger_ScriveSulFronteDiSalita()
@@ -250,15 +305,43 @@ Public Class DatabaseTests
     Assert.True(attendi(Function() ModbusDevice.ModbusDevice.HoldingRegisters(20) = 77))
   End Sub
 
-  ' Connessione fallita: DatabaseError (nel log) e nuovi tentativi ogni WatchTime finché il database non c'è.
-  <Fact>
-  Public Sub ConnessioneFallita_SollevaDatabaseErrorERiprova()
-    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
+  ' Connessione fallita: DatabaseError (nel log) e nuovi tentativi ogni WatchTime finché il database non c'è,
+  ' anche dove il provider non segnala la chiusura (PostgreSQL).
+  <Theory>
+  <InlineData(Db.DatabaseTypes.MySql, MARIADB)>
+  <InlineData(Db.DatabaseTypes.PostgreSQL, POSTGRESQL)>
+  Public Sub ConnessioneFallita_SollevaDatabaseErrorERiprova(ByVal tipo As Db.DatabaseTypes, ByVal stringa As String)
+    Dim disp = tabella(tipo, stringa.Replace("Password=landador", "Password=sbagliata"), variabiliDiCampo(10))
     Dim errori As Integer
     AddHandler disp.Connessione.DataLayer.DatabaseError, Sub(s, e) errori += 1
     avvia(tabellePrima:=False)
     Assert.True(attendi(Function() errori >= 2))
     Assert.Equal(Db.StatoEnum.Errore, disp.Connessione.Status)
+  End Sub
+
+  ' Stop durante un campione (la tabella bloccata da un'altra connessione lo trattiene): la disconnessione
+  ' attende che finisca, il campione è scritto e la connessione resta Disconnesso, senza errori.
+  <Fact>
+  Public Sub Arresto_DuranteUnCampioneLoLasciaFinire()
+    Dim disp = tabella(Db.DatabaseTypes.MySql, MARIADB, variabiliDiCampo(10))
+    avvia()
+    Using dl = lettore(disp.Connessione), processi = lettore(disp.Connessione)
+      Assert.True(attendi(Function() leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count > 0), dl.LastError)
+      Dim righe = leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count
+      leggi(dl, $"LOCK TABLES [{mTabella}] WRITE")
+      Assert.True(attendi(Function() leggi(processi, "SELECT INFO FROM information_schema.PROCESSLIST WHERE INFO LIKE 'INSERT%'").Rows.Count = 1))
+      Dim sblocco As New Threading.Thread(Sub()
+                                              Threading.Thread.Sleep(1000)
+                                              leggi(dl, "UNLOCK TABLES")
+                                            End Sub)
+      sblocco.Start()
+      mApp.DriverAvviato = False
+      disp.Connessione.Disconnetti()
+      sblocco.Join()
+      Threading.Thread.Sleep(500)
+      Assert.Equal(Db.StatoEnum.Disconnesso, disp.Connessione.Status)
+      Assert.Equal(righe + 1, leggi(dl, $"SELECT * FROM [{mTabella}]").Rows.Count)
+    End Using
   End Sub
 
   ' Senza la licenza database (Reg.License la rifiuta) si scrivono i 100 campioni demo e poi nessuno.
