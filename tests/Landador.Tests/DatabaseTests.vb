@@ -352,7 +352,13 @@ Public Class DatabaseTests
     disp.SamplingTime = Landador.Controlli.SyncTimer.Intervals.MILLI_5
     avvia(tabellePrima:=False)
     Dim csv As String = Path.Combine(mCartella, mTabella & ".csv")
-    Dim righe = Function() If(File.Exists(csv), File.ReadAllLines(csv).Length - 1, 0)
+    ' Letto senza impedire la scrittura: un file aperto dal test farebbe perdere un campione al driver.
+    Dim righe = Function()
+                  If Not File.Exists(csv) Then Return 0
+                  Using r As New StreamReader(New FileStream(csv, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                    Return r.ReadToEnd().Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries).Length - 1
+                  End Using
+                End Function
     Assert.True(attendi(Function() righe() >= 100))
     Threading.Thread.Sleep(1000)
     Assert.Equal(100, righe())
