@@ -143,15 +143,15 @@ Namespace Driver
 			
 			mVariableRefresh = New VarInternal("Refresh", String.Empty, True, False, Me)
 			
-			Dim arr As UShort() = New UShort(0) {}
-			Dim arr2 As Byte() = New Byte(0) {}
+			Dim initialRecords As UShort() = New UShort(0) {}
+			Dim initialBytes As Byte() = New Byte(0) {}
 			mVariableFileCommand = New VarInternal(FILE & ".Command", String.Empty, True, 0, Me)
 			mVariableFileState = New VarInternal(FILE & ".State", String.Empty, False, FileState.NoError, Me)
 			mVariableFileSlaveAddress = New VarInternal(FILE & ".SlaveAddress", String.Empty, True, CByte(1), Me)
 			mVariableFileFileNumber = New VarInternal(FILE & ".FileNumber", String.Empty, True, CUShort(0), Me)
-			mVariableFileRecordsNumber = New VarInternal(FILE & ".RecordsNumber", String.Empty, True, arr, Me)
-			mVariableFileRecordsLength = New VarInternal(FILE & ".RecordsLength", String.Empty, True, arr, Me)
-			mVariableFileBytes = New VarInternal(FILE & ".Bytes", String.Empty, True, arr2, Me)
+			mVariableFileRecordsNumber = New VarInternal(FILE & ".RecordsNumber", String.Empty, True, initialRecords, Me)
+			mVariableFileRecordsLength = New VarInternal(FILE & ".RecordsLength", String.Empty, True, initialRecords, Me)
+			mVariableFileBytes = New VarInternal(FILE & ".Bytes", String.Empty, True, initialBytes, Me)
 			mVariabiliInterne.Add(mVariableFileCommand)
 			mVariabiliInterne.Add(mVariableFileState)
 			mVariabiliInterne.Add(mVariableFileSlaveAddress)
@@ -1432,7 +1432,7 @@ Namespace Driver
 								' With UpdateValueOnlyOnChange on, an unchanged value is not
 								' rewritten; only its read time is refreshed. ToUpdate forces a
 								' write anyway.
-								Dim WriteValue As Boolean = Not mParent.Project.OpzioniProgetto.UpdateValueOnlyOnChange _
+								Dim forceUpdate As Boolean = Not mParent.Project.OpzioniProgetto.UpdateValueOnlyOnChange _
 									OrElse variabili(j).ToUpdate
 								
 								Select Case variabili(j).TipoDati
@@ -1440,7 +1440,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_STRING
 										
 										Dim s As String = System.Text.Encoding.ASCII.GetString(lArray).Trim(ControlChars.NullChar)
-										If WriteValue OrElse s <> CType(variabili(j).Value, String) Then
+										If forceUpdate OrElse s <> CType(variabili(j).Value, String) Then
 											variabili(j).Value = s
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1451,7 +1451,7 @@ Namespace Driver
 										
 										variabili(j).RegisterValue = BitConverter.ToInt16(lArray, 0)
 										Dim value As Boolean = GetBit(variabili(j).RegisterValue, CType(variabili(j).Bit, Integer))
-										If WriteValue OrElse value <> CType(variabili(j).Value, Boolean) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Boolean) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1461,7 +1461,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_INT
 										
 										Dim value As Int16 = BitConverter.ToInt16(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Short) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Short) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1471,7 +1471,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_UINT
 										
 										Dim value As UInt16 = BitConverter.ToUInt16(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, UShort) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, UShort) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1481,7 +1481,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_LONG
 										
 										Dim value As Int32 = BitConverter.ToInt32(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Integer) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Integer) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1491,7 +1491,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_ULONG
 										
 										Dim value As UInt32 = BitConverter.ToUInt32(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, UInteger) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, UInteger) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1501,7 +1501,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_ULONG64
 										
 										Dim value As UInt64 = BitConverter.ToUInt64(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, ULong) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, ULong) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1511,7 +1511,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_LONG64
 										
 										Dim value As Int64 = BitConverter.ToInt64(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Long) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Long) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1521,7 +1521,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_REAL
 										
 										Dim value As Single = BitConverter.ToSingle(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Single) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1531,7 +1531,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_SMESUREMENT
 										
 										Dim value As Single = Converter.BytesToSignedMesurement(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Single) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1541,7 +1541,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_UMESUREMENT
 										
 										Dim value As Single = Converter.BytesToUnsignedMesurement(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Single) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Single) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1551,7 +1551,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_DOUBLE
 										
 										Dim value As Double = BitConverter.ToDouble(lArray, 0)
-										If WriteValue OrElse value <> CType(variabili(j).Value, Double) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Double) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else
@@ -1561,7 +1561,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_BCD
 										
 										Dim value As Integer = DriverCommon.BCD2Integer(lArray(0), lArray(1))
-										If WriteValue OrElse value <> CType(variabili(j).Value, Integer) Then
+										If forceUpdate OrElse value <> CType(variabili(j).Value, Integer) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
 										Else

@@ -166,34 +166,29 @@ Namespace Driver
         ''' </summary>
         Protected Sub OnReadResponse(ByVal bytes() As Byte)
             If mReadResponseCallback IsNot Nothing Then
-                Dim none As New Landador.DriverIO.DataEventArgs(bytes)
-                mReadResponseCallback(Me, none)
+                mReadResponseCallback(Me, New Landador.DriverIO.DataEventArgs(bytes))
             End If
         End Sub
         Protected Sub OnWriteResponse()
             If (mWriteResponseCallback IsNot Nothing) Then
-                Dim none As New EventArgs()
-                mWriteResponseCallback(Me, none)
+                mWriteResponseCallback(Me, New EventArgs())
             End If
         End Sub
 
         Protected Sub OnError(ByVal strError As String)
             If mErrorCallback IsNot Nothing Then
-                Dim none As New Landador.DriverIO.MsgEventArgs(strError)
-                mErrorCallback(Me, none)
+                mErrorCallback(Me, New Landador.DriverIO.MsgEventArgs(strError))
             End If
         End Sub
 
         Protected Sub OnReadFileResponse(ByVal bytes() As Byte)
             If mReadFileResponseCallback IsNot Nothing Then
-                Dim none As New Landador.DriverIO.DataEventArgs(bytes)
-                mReadFileResponseCallback(Me, none)
+                mReadFileResponseCallback(Me, New Landador.DriverIO.DataEventArgs(bytes))
             End If
         End Sub
         Protected Sub OnWriteFileResponse()
             If (mWriteFileResponseCallback IsNot Nothing) Then
-                Dim none As New EventArgs()
-                mWriteFileResponseCallback(Me, none)
+                mWriteFileResponseCallback(Me, New EventArgs())
             End If
         End Sub
 
