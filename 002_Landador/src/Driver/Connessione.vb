@@ -560,7 +560,7 @@ Namespace Driver
 				Exit Sub
 			End If
 			
-			If e.Message = "Bad Slave Address!!" Then
+			If e.Message = ModbusAP.BAD_SLAVE_ADDRESS Then
 				writeError(e.Message)
 				Disconnetti()
 				Connetti()
@@ -568,7 +568,7 @@ Namespace Driver
 			End If
 			
 			' Counter errors are only counted. Neither the cursor nor the device moves on here.
-			If e.Message.StartsWith("TCP Counter Error") Then
+			If e.Message.StartsWith(DataLinkTCP.TcpCounterError) Then
 				' Eliminato in data 25/06/2018 in quanto il controllo era stato messo poichè il campo Indirizzo veniva usato dal comando Open che durava molto a lungo sul MicroStep Nuovo,
 				' questo però portava a degli errori sul counter e si entrava in una spirale negativa.
 				' Oggi, tramite Pulse, si è modificato il Refresh Tag dei Commands, inserendo un Watch Time configurabile dall'esterno e mettendolo, di default, a 2000ms.

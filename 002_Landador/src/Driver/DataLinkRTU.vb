@@ -35,8 +35,8 @@ Namespace Driver
             ' Five bytes is the shortest reply: address, function, one byte and two CRC bytes, as
             ' in an exception response.
             If (bytesList.Count < 5) Then
-                OnError($"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes))}" & vbCrLf &
-                        $"{Risorse.TestiCommon.ComErrorPochiByte}")
+                OnError(Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes)) & vbCrLf &
+                        Risorse.TestiCommon.ComErrorPochiByte)
                 mResetCOM = True
                 Exit Sub
             End If
@@ -65,8 +65,8 @@ Namespace Driver
             End If
 
             If Not IsCrcOK(bytesList.ToArray()) Then
-                OnError($"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(bytesList.ToArray))}" & vbCrLf &
-                        $"{Risorse.TestiCommon.ComErrorCRC}")
+                OnError(Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(bytesList.ToArray)) & vbCrLf &
+                        Risorse.TestiCommon.ComErrorCRC)
                 mResetCOM = True
                 Exit Sub
             End If
@@ -77,8 +77,8 @@ Namespace Driver
                     ' A frame shorter than its byte count is not trimmed, so this rejects it even
                     ' when its CRC matched.
                     If Not (bytesList.Count = bytesList(2) + 5) Then
-                        OnError($"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(bytesList.ToArray))}" & vbCrLf &
-                            $"{Risorse.TestiCommon.ComErrorPochiByte}")
+                        OnError(Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(bytesList.ToArray)) & vbCrLf &
+                            Risorse.TestiCommon.ComErrorPochiByte)
                         mResetCOM = True
                         Exit Sub
                     End If

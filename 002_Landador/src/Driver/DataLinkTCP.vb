@@ -27,23 +27,23 @@ Namespace Driver
 
             ' Eight bytes is the header plus address and function.
             If e.Bytes.Length < 8 Then
-                OnError($"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes))}" & vbCrLf &
-                        $"{Risorse.TestiCommon.ComErrorPochiByte}")
+                OnError(Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes)) & vbCrLf &
+                        Risorse.TestiCommon.ComErrorPochiByte)
                 Return
             End If
 
             ' Length field must match the bytes after the header; a reply longer than 261 bytes
             ' makes CByte throw OverflowException.
             If e.Bytes(5) <> CByte(e.Bytes.Length - 6) Then
-                OnError($"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes))}" & vbCrLf &
-                        $"{Risorse.TestiCommon.strTCPerror}")
+                OnError(Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes)) & vbCrLf &
+                        Risorse.TestiCommon.strTCPerror)
                 Return
             End If
 
             ' A reply with another transaction number is reported, then Receive is called again.
             If e.Bytes(1) <> mCounter Then
-                OnError($"{TcpCounterError}" & vbCrLf &
-                        $"{Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes))}")
+                OnError(TcpCounterError & vbCrLf &
+                        Risorse.TestiCommon.ControlloLunghezza.FormatWith(BitConverter.ToString(e.Bytes)))
                 Receive()
                 Return
             End If
