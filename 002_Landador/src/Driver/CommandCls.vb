@@ -63,9 +63,9 @@ Namespace Driver
       ' Types 0 and 1 count bits, packed eight per byte. Types 3 and 4 count two-byte registers,
       ' so Lunghezza 10 gives 20 bytes. Any other type leaves 0, and the buffer becomes empty.
       Select Case mTipo
-        Case 0, 1
+        Case ProtocolArea.OutputCoil, ProtocolArea.InputCoil
           LunghezzaByte = DriverCommon.CeilingModulo(8, Lunghezza) \ 8
-        Case 3, 4
+        Case ProtocolArea.InputRegister, ProtocolArea.OutputRegister
           LunghezzaByte = Lunghezza * 2
       End Select
       ' Reallocating discards whatever the previous buffer held.

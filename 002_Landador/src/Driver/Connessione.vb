@@ -145,7 +145,7 @@ Namespace Driver
 			
 			Dim initialRecords As UShort() = New UShort(0) {}
 			Dim initialBytes As Byte() = New Byte(0) {}
-			mVariableFileCommand = New VarInternal(FILE & ".Command", String.Empty, True, 0, Me)
+			mVariableFileCommand = New VarInternal(FILE & ".Command", String.Empty, True, CInt(FileCommand.None), Me)
 			mVariableFileState = New VarInternal(FILE & ".State", String.Empty, False, FileState.NoError, Me)
 			mVariableFileSlaveAddress = New VarInternal(FILE & ".SlaveAddress", String.Empty, True, CByte(1), Me)
 			mVariableFileFileNumber = New VarInternal(FILE & ".FileNumber", String.Empty, True, CUShort(0), Me)

@@ -610,7 +610,7 @@ Namespace Driver
         End Property
         Public ReadOnly Property BitToString() As String
             Get
-                If (mTipo = 3 OrElse mTipo = 4) AndAlso mTipoDati = 0 Then
+                If (mTipo = ProtocolArea.InputRegister OrElse mTipo = ProtocolArea.OutputRegister) AndAlso mTipoDati = ProtocolDataType.TYPE_BOOLEAN Then
                     Return mBit.ToString
                 Else
                     If Datatype = ProtocolDataType.TYPE_STRING Then
@@ -671,7 +671,7 @@ Namespace Driver
                 Select Case mTipoDati
 
 
-                    Case 12 'stringa ascii
+                    Case ProtocolDataType.TYPE_STRING 'stringa ascii
                         Return mLength.ToString
 
                 End Select
@@ -711,7 +711,7 @@ Namespace Driver
             Get
 
                 'aggiunge un eventuale elemento in caso di byteoffset 
-                If mTipoDati = 12 Then
+                If mTipoDati = ProtocolDataType.TYPE_STRING Then
                     ' Two characters per 16-bit register, rounded up. Length 5 needs 3 registers.
                     Return (mLength + 1) \ 2
 
@@ -878,7 +878,7 @@ Namespace Driver
 
         Public ReadOnly Property IsWritable As Boolean Implements IVariable.IsWritable
             Get
-                Return mTipo = 0 OrElse mTipo = 4
+                Return mTipo = ProtocolArea.OutputCoil OrElse mTipo = ProtocolArea.OutputRegister
             End Get
         End Property
 
@@ -947,7 +947,7 @@ Namespace Driver
         ''' </summary>
         Private Sub valoreIniziale()
             If Not [Enum].IsDefined(GetType(ProtocolDataType), mTipoDati) Then
-                mTipoDati = 1
+                mTipoDati = ProtocolDataType.TYPE_INT
             End If
 
             Dim valore As Object
