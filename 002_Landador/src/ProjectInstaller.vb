@@ -9,21 +9,21 @@ Imports System.ServiceProcess
 Public Class ProjectInstaller
   Inherits System.Configuration.Install.Installer
 
-  Friend WithEvents TestServiceProcessInstaller As System.ServiceProcess.ServiceProcessInstaller
-  Friend WithEvents TestServiceInstaller As System.ServiceProcess.ServiceInstaller
+  Friend WithEvents LandadorServiceProcessInstaller As System.ServiceProcess.ServiceProcessInstaller
+  Friend WithEvents LandadorServiceInstaller As System.ServiceProcess.ServiceInstaller
 
   Public Sub New()
     MyBase.New()
 
-    Me.TestServiceProcessInstaller = New ServiceProcessInstaller()
-    Me.TestServiceInstaller = New ServiceInstaller()
-    With Me.TestServiceProcessInstaller
+    Me.LandadorServiceProcessInstaller = New ServiceProcessInstaller()
+    Me.LandadorServiceInstaller = New ServiceInstaller()
+    With Me.LandadorServiceProcessInstaller
       ' Runs as LocalSystem, so no user name or password is needed.
       .Account = ServiceAccount.LocalSystem
       .Password = Nothing
       .Username = Nothing
     End With
-    With Me.TestServiceInstaller
+    With Me.LandadorServiceInstaller
       .Description = "Landador Modnet to Modbus Service"
       .DisplayName = .Description
       ' Must equal LandadorService.ServiceName.
@@ -31,7 +31,7 @@ Public Class ProjectInstaller
       ' Starts automatically with Windows.
       .StartType = ServiceStartMode.Automatic
     End With
-    Installers.AddRange({Me.TestServiceProcessInstaller, Me.TestServiceInstaller})
+    Installers.AddRange({Me.LandadorServiceProcessInstaller, Me.LandadorServiceInstaller})
   End Sub
 
   <System.Diagnostics.DebuggerNonUserCode()>
