@@ -101,9 +101,8 @@ Public Class ModnetControl
         For Each conn As Driver.Connessione In connessioni
             Dim nodeConn As New Landador.Finestre.NodoConnessione(conn)
             Me.TV.Nodes.Add(nodeConn)
-            For Each g As Driver.Dispositivo In conn.Dispositivi
-                Dim nodoV As New Landador.Finestre.NodoDispositivo(g)
-                nodeConn.Nodes.Add(nodoV)
+            For Each disp As Driver.Dispositivo In conn.Dispositivi
+                nodeConn.Nodes.Add(New Landador.Finestre.NodoDispositivo(disp))
             Next
         Next
         Me.TV.EndUpdate()
@@ -141,8 +140,7 @@ Public Class ModnetControl
             If TypeOf (n) Is Landador.Finestre.NodoConnessione Then
                 mConnessione = DirectCast(n, Landador.Finestre.NodoConnessione).Connessione
             Else  'disp
-                Dim nd As Landador.Finestre.NodoDispositivo = DirectCast(n, Landador.Finestre.NodoDispositivo)
-                mDispositivo = nd.Dispositivo
+                mDispositivo = DirectCast(n, Landador.Finestre.NodoDispositivo).Dispositivo
                 mConnessione = mDispositivo.Connessione
             End If
         End If
@@ -242,16 +240,13 @@ Public Class ModnetControl
         ' The header resize and renderer cast are skipped in the designer.
         If Me.DesignMode Then Return
         ' The header row is made 20% taller, e.g. 18 becomes CInt(21.6) = 22.
-        Dim h As Integer = CInt(Me.grd.Rows(0).HeightDisplay * 1.2)
-        Me.grd.Rows(0).HeightDisplay = h
+        Me.grd.Rows(0).HeightDisplay = CInt(Me.grd.Rows(0).HeightDisplay * 1.2)
         rendering()
     End Sub
     Private Sub rendering()
         ' Throws InvalidCastException unless the toolstrip renderer is an Office2007Renderer.
         Dim backC As Color = CType(ToolStripManager.Renderer, Landador.Controlli.Renderer.Office2007Renderer).Toolstrip.BackgroundTop
-        Dim backGradientC As Color = Landador.Controlli.Drawing.Colors.DarkColor(backC, 15)
-        Dim splitterC As Color = Landador.Controlli.Drawing.Colors.DarkColor(backC, 30)
-        VSplitter.BackColor = splitterC
+        VSplitter.BackColor = Landador.Controlli.Drawing.Colors.DarkColor(backC, 30)
         'c1 grid background
         Me.grd.Styles.EmptyArea.BackColor = SystemColors.Window
     End Sub
