@@ -17,7 +17,7 @@ Namespace McLog
         Private mDateTimeFormat As String = New Utility.DateTimeFormats().DateTimeMs
         Private mLogControl As ILogControl
         Private mWriter As StreamWriter
-        Private mFileWriter As String
+        Private mFileAperto As String
 
         ''' <param name="nome">nome base dei file di log.</param>
         Public Sub New(ByVal nome As String)
@@ -129,11 +129,11 @@ Namespace McLog
 
         Private Sub apriFile()
             Dim file As String = Me.File
-            If mWriter IsNot Nothing AndAlso file = mFileWriter Then Exit Sub
+            If mWriter IsNot Nothing AndAlso file = mFileAperto Then Exit Sub
             chiudiFile()
             Directory.CreateDirectory(Path.GetDirectoryName(file))
             mWriter = New StreamWriter(New FileStream(file, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)) With {.AutoFlush = True}
-            mFileWriter = file
+            mFileAperto = file
         End Sub
 
         Private Sub chiudiFile()
