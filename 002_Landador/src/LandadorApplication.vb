@@ -45,7 +45,7 @@ Partial Friend Class LandadorApplication
         msFormMain = New Finestre.frmMain(Me)
         msLogger = New McLog.Log("Landador")
         With msLogger
-            .LogControl = CType(msFormMain, ILandadorFormMain).LogControl
+            .LogControl = msFormMain.LogControl
             If mSetting.SettingsLog IsNot Nothing Then .Impostazioni = mSetting.SettingsLog
             If mSetting.DateTimeFormat IsNot Nothing Then .DateTimeFormat = mSetting.DateTimeFormat.DateTimeMs
         End With
@@ -130,7 +130,7 @@ Partial Friend Class LandadorApplication
         End Get
         Set(value As Boolean)
             mModificato = value
-            If msFormMain IsNot Nothing Then CType(msFormMain, ILandadorFormMain).SetText()
+            If msFormMain IsNot Nothing Then msFormMain.SetText()
         End Set
     End Property
 
