@@ -22,9 +22,9 @@ Public Class Settings
     Private mCaricaUltimaConf As Boolean
     Private mExitWithNoClient As Boolean
     ''' <summary>
-    ''' Zero is the default member of Languages, whatever that maps to.
+    ''' English until a saved language is loaded.
     ''' </summary>
-    Private mLanguage As Languages = 0
+    Private mLanguage As Languages = Languages.ENGLISH
     Private mTopMost As Boolean = False
     Private mSettingsFinestraMBSlave As Landador.ModbusUI.ImpostazioniFinestraMBSlave
     Private mMBSlaveMappingSetting As Landador.Mapping.MappingSetting

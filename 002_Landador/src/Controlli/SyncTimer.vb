@@ -42,7 +42,7 @@ Namespace Controlli
 
         Public Shared Function IntervalsToString(ByVal i As Intervals) As String
             If i = Intervals.MILLI_5 Then Return "5 ms"
-            If CInt(i) < 60 Then Return CInt(i) & " sec"
+            If i < Intervals.i1min Then Return CInt(i) & " sec"
             Return CInt(i) \ 60 & " min"
         End Function
 
