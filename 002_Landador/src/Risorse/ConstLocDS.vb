@@ -52,8 +52,8 @@ Partial Public Class ConstLocDS
     End Property
 
     ''' <summary>
-    ''' Nella parte 002 i tipi di connessione del driver (Driver.TipiConnessione), nella parte 001 i
-    ''' tipi di database (Database.Driver.DatabaseTypes).
+    ''' Per il driver i tipi di connessione (Driver.TipiConnessione), per l'add-on database i tipi di
+    ''' database (Database.Driver.DatabaseTypes).
     ''' </summary>
     Public Class TipoConnessioneDataTable
         Inherits TabDS.ID_NomeDataTable
