@@ -1450,7 +1450,7 @@ Namespace Driver
 									Case ProtocolDataType.TYPE_BOOLEAN
 										
 										variabili(j).RegisterValue = BitConverter.ToInt16(lArray, 0)
-										Dim value As Boolean = GetBit(variabili(j).RegisterValue, CType(variabili(j).Bit, Integer))
+										Dim value As Boolean = GetBit(variabili(j).RegisterValue, variabili(j).Bit)
 										If forceUpdate OrElse value <> CType(variabili(j).Value, Boolean) Then
 											variabili(j).Value = value
 											variabili(j).Status = StatoEnum.Connesso
@@ -2238,7 +2238,7 @@ Namespace Driver
 						subArray = New Byte(mRecordsLength(i) * 2 - 1) {}
 						Array.Copy(fileBytes, s, subArray, 0, subArray.Length)
 						mFileBytesArray.Add(subArray)
-						s += CInt(subArray.Length)
+						s += subArray.Length
 					Next
 					writeTrace("Start Upload File n. " & mFileNumber)
 					
@@ -2254,7 +2254,7 @@ Namespace Driver
 			
 			' During a transfer, State holds the 1-based number of the record being sent. The
 			' negative values mark the end states.
-			mVariableFileState.Value = CInt(mCurrentCommandIndex) + 1
+			mVariableFileState.Value = mCurrentCommandIndex + 1
 			
 			Select Case CType(mVariableFileCommand.Value, FileCommand)
 				
