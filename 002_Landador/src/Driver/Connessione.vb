@@ -192,8 +192,7 @@ Namespace Driver
 			If mTarget IsNot Nothing AndAlso mTarget.InvokeRequired Then
 				' Called from a timer or IO thread, the write is re-posted to the Target thread.
 				' BeginInvoke does not wait for it.
-				Dim d As New writeErrorDelegate(AddressOf writeError)
-				mTarget.BeginInvoke(d, New Object() {str})
+				mTarget.BeginInvoke(New writeErrorDelegate(AddressOf writeError), New Object() {str})
 			Else
 				Logger.WriteError(testoLog(str), mLogEnabled)
 			End If

@@ -123,8 +123,7 @@ Namespace Driver
         ''' </summary>
         Friend Sub writeError(ByVal str As String)
             If mTarget IsNot Nothing AndAlso mTarget.InvokeRequired Then
-                Dim d As New writeErrorDelegate(AddressOf writeError)
-                mTarget.BeginInvoke(d, New Object() {str})
+                mTarget.BeginInvoke(New writeErrorDelegate(AddressOf writeError), New Object() {str})
             Else
                 Logger.WriteError(testoLog(str), mLogEnabled)
             End If
@@ -216,8 +215,7 @@ Namespace Driver
             ' Normally Elapsed already arrives on the Target thread through SynchronizingObject.
             ' This branch only marshals when it does not.
             If mTarget IsNot Nothing AndAlso mTarget.InvokeRequired Then
-                Dim d As New ElapsedEventHandler(AddressOf mTmrPresenzaVar_Timer)
-                mTarget.BeginInvoke(d, New Object() {source, e})
+                mTarget.BeginInvoke(New ElapsedEventHandler(AddressOf mTmrPresenzaVar_Timer), New Object() {source, e})
             Else
                 For Each var As Variabile In mVariabili
                     If var.Status = StatoEnum.Errore Then
@@ -231,8 +229,7 @@ Namespace Driver
             ' Only sets the flag. No trace or StatusChanged is raised when the device comes back
             ' online.
             If mTarget IsNot Nothing AndAlso mTarget.InvokeRequired Then
-                Dim d As New ElapsedEventHandler(AddressOf mTmrPresenza_Timer)
-                mTarget.BeginInvoke(d, New Object() {source, e})
+                mTarget.BeginInvoke(New ElapsedEventHandler(AddressOf mTmrPresenza_Timer), New Object() {source, e})
             Else
                 mOnline = True
             End If
