@@ -5,7 +5,7 @@ Namespace Controlli
     ''' <summary>
     ''' Set di icone condiviso dell'applicazione. Assegna la sua ImageList ai controlli (SetImageList)
     ''' e l'immagine di una chiave alle voci di menu e toolbar (SetImageKeyTSI).
-    ''' Le icone sono segnaposto disegnati nel codice: cerchi colorati per gli stati, quadrati per le azioni.
+    ''' Le icone sono disegnate nel codice: cerchi colorati per gli stati, quadrati per le azioni.
     ''' </summary>
     Public Class IconImageList
         Inherits Component
