@@ -148,10 +148,10 @@ Namespace Modbus
             Dim fc = pdu(0)
             Dim tipo As MemoryAreaType
             Select Case fc
-                Case 1, 5, 15 : tipo = MemoryAreaType.Coils
-                Case 2 : tipo = MemoryAreaType.DiscreteInputs
-                Case 3, 6, 16 : tipo = MemoryAreaType.HoldingRegisters
-                Case 4 : tipo = MemoryAreaType.InputRegisters
+                Case Driver.FunctionCode.ReadCoilStatus, Driver.FunctionCode.ForceSingleCoil, Driver.FunctionCode.ForceMultipleCoils : tipo = MemoryAreaType.Coils
+                Case Driver.FunctionCode.ReadInputStatus : tipo = MemoryAreaType.DiscreteInputs
+                Case Driver.FunctionCode.ReadHoldingRegisters, Driver.FunctionCode.PresetSingleRegister, Driver.FunctionCode.PresetMultipleRegisters : tipo = MemoryAreaType.HoldingRegisters
+                Case Driver.FunctionCode.ReadInputRegisters : tipo = MemoryAreaType.InputRegisters
                 Case Else : Return eccezione(fc, ILLEGAL_FUNCTION)
             End Select
             If pdu.Length < 5 Then Return eccezione(fc, ILLEGAL_DATA_VALUE)
@@ -160,7 +160,7 @@ Namespace Modbus
             Dim valori As UShort()
 
             Select Case fc
-                Case 1, 2, 3, 4
+                Case Driver.FunctionCode.ReadCoilStatus, Driver.FunctionCode.ReadInputStatus, Driver.FunctionCode.ReadHoldingRegisters, Driver.FunctionCode.ReadInputRegisters
                     If quantita < 1 OrElse quantita > If(fc <= 2, 2000, 125) Then Return eccezione(fc, ILLEGAL_DATA_VALUE)
                     Dim area = trovaArea(tipo, indirizzo, quantita)
                     If area Is Nothing Then Return eccezione(fc, ILLEGAL_DATA_ADDRESS)
@@ -171,10 +171,10 @@ Namespace Modbus
                     risposta(1) = CByte(dati.Length)
                     Array.Copy(dati, 0, risposta, 2, dati.Length)
                     Return risposta
-                Case 5
+                Case Driver.FunctionCode.ForceSingleCoil
                     If quantita <> &HFF00 AndAlso quantita <> 0 Then Return eccezione(fc, ILLEGAL_DATA_VALUE)
                     valori = {If(quantita = 0, 0US, 1US)}
-                Case 6
+                Case Driver.FunctionCode.PresetSingleRegister
                     valori = {CUShort(quantita)}
                 Case Else
                     Dim maxQuantita = If(fc = 15, 1968, 123)
