@@ -41,14 +41,12 @@ Namespace Driver
         Protected Sub OnDataReceived(ByVal bytes() As Byte)
             ' Both callbacks are optional. Data and errors are dropped when none is set.
             If mDataReceivedCallback IsNot Nothing Then
-                Dim e As New DataEventArgs(bytes)
-                mDataReceivedCallback(Me, e)
+                mDataReceivedCallback(Me, New DataEventArgs(bytes))
             End If
         End Sub
         Protected Sub OnError(ByVal strError As String)
             If mErrorCallback IsNot Nothing Then
-                Dim e As New MsgEventArgs(strError)
-                mErrorCallback(Me, e)
+                mErrorCallback(Me, New MsgEventArgs(strError))
             End If
         End Sub
 #End Region

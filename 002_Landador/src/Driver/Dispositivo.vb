@@ -156,15 +156,13 @@ Namespace Driver
         ''' through BeginInvoke. Handlers run on the Target thread after this method returns.
         ''' </summary>
         Protected Sub OnStatusChanged()
-            Dim e As EventArgs = EventArgs.Empty
             If mTarget IsNot Nothing AndAlso StatusChangedEvent IsNot Nothing Then
-                mTarget.BeginInvoke(StatusChangedEvent, New Object() {Me, e})
+                mTarget.BeginInvoke(StatusChangedEvent, New Object() {Me, EventArgs.Empty})
             End If
         End Sub
         Friend Sub OnVarChanged()
-            Dim e As EventArgs = EventArgs.Empty
             If Target IsNot Nothing AndAlso VarChangedEvent IsNot Nothing Then
-                Target.BeginInvoke(VarChangedEvent, New Object() {Me, e})
+                Target.BeginInvoke(VarChangedEvent, New Object() {Me, EventArgs.Empty})
             End If
         End Sub
 
