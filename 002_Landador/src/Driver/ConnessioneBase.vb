@@ -94,10 +94,9 @@ Public MustInherit Class ConnessioneBase
     Public Event UtilizzoReteChanged As EventHandler
 
     Protected Sub OnUtilizzoReteChanged()
-        Dim args As EventArgs = EventArgs.Empty
         ' Without a target or a handler this event is never raised, unlike StatusChanged.
         If Not mTarget Is Nothing AndAlso UtilizzoReteChangedEvent IsNot Nothing Then
-            mTarget.BeginInvoke(UtilizzoReteChangedEvent, New Object() {Me, args})
+            mTarget.BeginInvoke(UtilizzoReteChangedEvent, New Object() {Me, EventArgs.Empty})
         End If
     End Sub
 
