@@ -66,12 +66,12 @@ Friend Class LandadorService
       .Dispose()
     End With
   End Sub
-  Public Sub New(ma As LandadorApplication)
+  Public Sub New(ByVal landadorApplication As LandadorApplication)
     Me.AutoLog = False
     Me.CanShutdown = True
     ' Must match the ServiceName set in ProjectInstaller.
     Me.ServiceName = "Modnet2ModbusService"
-    mLandadorApplication = ma
+    mLandadorApplication = landadorApplication
   End Sub
 
   <System.Diagnostics.DebuggerNonUserCode()>
