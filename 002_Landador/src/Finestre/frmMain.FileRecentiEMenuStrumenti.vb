@@ -137,10 +137,10 @@ Partial Friend Class frmMain
             ' Serve a memorizzare i valori solo in modalità NORMALE.
             ' Questo perchè in memoria vanno memorizzati per ripristinare
             ' la dimensione di una finestra in modalità NORAMLE.
-            If Me.Left <> -32000 Then mLeft2 = Me.Left
-            If Me.Top <> -32000 Then mTop2 = Me.Top
-            mWidth2 = Me.Width
-            mHeight2 = Me.Height
+            If Me.Left <> -32000 Then mLeft = Me.Left
+            If Me.Top <> -32000 Then mTop = Me.Top
+            mWidth = Me.Width
+            mHeight = Me.Height
         End If
         ' Minimizing sends the window to the tray. mStatoFinestra keeps the last non-minimized
         ' state, which NI_DoubleClick restores.

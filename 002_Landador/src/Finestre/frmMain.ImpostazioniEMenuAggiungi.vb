@@ -34,12 +34,12 @@ Partial Friend Class frmMain
             Dim ris As New ImpostazioniFinestra
             With ris
                 .WindowState = Me.WindowState
-                ' The position and size come from the stored mLeft2/mTop2/mWidth2/mHeight2 fields,
+                ' The position and size come from the stored mLeft/mTop/mWidth/mHeight fields,
                 ' not from the form's current bounds.
-                .Left = mLeft2
-                .Top = mTop2
-                .Width = mWidth2
-                .Height = mHeight2
+                .Left = mLeft
+                .Top = mTop
+                .Width = mWidth
+                .Height = mHeight
                 .PosSplitter = Me.Splitter.SplitPosition
 
                 ' Each list is cleared before filling, so index n always holds the width of column

@@ -29,13 +29,13 @@ Partial Friend Class frmMain
     Private Const MAX_FILE_RECENTI As Integer = 20
 
     'Applicazione ridotta a icona
-    Private mLeft2 As Integer
+    Private mLeft As Integer
     ''' <summary>
     ''' These fields and mSettingsReaded are plain values that start at 0 and False until set.
     ''' </summary>
-    Private mTop2 As Integer
-    Private mWidth2 As Integer
-    Private mHeight2 As Integer
+    Private mTop As Integer
+    Private mWidth As Integer
+    Private mHeight As Integer
 
     'ultimo stato finestra: serve per capire se maximize a schermo intero
 
