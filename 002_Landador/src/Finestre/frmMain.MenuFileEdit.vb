@@ -79,9 +79,9 @@ Namespace Finestre
                 ' Tipo and TipoDati are written as enum names for Enum.Parse on import. Bit is
                 ' written as -1 for non-bit variables, and import ignores it. No field is quoted
                 ' or escaped.
-                out &= v.Name & ";" & CStr(v.RefreshTime) & ";" & CType(v.Tipo, Driver.ProtocolArea).ToString() & ";" &
-                       v.Indirizzo & ";" & CType(v.TipoDati, Driver.ProtocolDataType).ToString() & ";" &
-                       v.Bit & ";" & v.Attivo & ";" & v.Description & vbCrLf
+                out &= v.Name & IMP_EXP_SEP & CStr(v.RefreshTime) & IMP_EXP_SEP & CType(v.Tipo, Driver.ProtocolArea).ToString() & IMP_EXP_SEP &
+                       v.Indirizzo & IMP_EXP_SEP & CType(v.TipoDati, Driver.ProtocolDataType).ToString() & IMP_EXP_SEP &
+                       v.Bit & IMP_EXP_SEP & v.Attivo & IMP_EXP_SEP & v.Description & vbCrLf
             Next
             Return out
         End Function
@@ -94,13 +94,13 @@ Namespace Finestre
             Dim rows As String() = s.Split(firstSplitter, StringSplitOptions.RemoveEmptyEntries)
             ' An empty file or a header with no data rows ends the import without any log message.
             If rows.Length < 2 Then
-                GoTo exit_sub
+                Exit Sub
             End If
             If rows(0).Trim() <> IMP_EXP_INTESTAZIONE Then ' Test intestazione
                 mLandadorApplication.Logger.WriteError(Resources.TestiCommon.ImportErrorCSV, True)
-                GoTo exit_sub
+                Exit Sub
             End If
-            Dim secondSplitter As String() = {";"}
+            Dim secondSplitter As String() = {IMP_EXP_SEP}
             Dim modelSize As Integer = IMP_EXP_INTESTAZIONE.Split(secondSplitter, StringSplitOptions.None).Length
             ' result starts as Cancel so the first duplicate always shows the form. It then
             ' carries over between rows, so a "for all" answer applies to every later duplicate.
@@ -130,7 +130,7 @@ Namespace Finestre
                         ' Cancel stops the whole import, but the rows added or overwritten before
                         ' it stay in the device.
                         If result = frmMsgCopia.FormCopiaReturn.Cancel Then
-                            GoTo exit_sub
+                            Exit Sub
                         End If
                         ' Overwrite copies the fields onto the existing object and keeps its name,
                         ' so commands that refer to the variable by name still find it.
@@ -160,7 +160,6 @@ Namespace Finestre
                     mLandadorApplication.Logger.WriteError(Resources.TestiCommon.ImportRow.FormatWith(row) & errorStr & " - """ & rows(row) & """", True)
                 End If
             Next
-exit_sub:
         End Sub
 
         ''' <summary>
@@ -174,11 +173,11 @@ exit_sub:
             ' RefreshTime
             Dim refreshTime As Integer
             If Integer.TryParse(cols(1).Trim(), refreshTime) Then
-                If refreshTime < 0 Then
-                    errorStr = "RefreshTime < " & 0
+                If refreshTime < Driver.Variabile.RefreshTimeMin Then
+                    errorStr = "RefreshTime < " & Driver.Variabile.RefreshTimeMin
                     Return False
-                ElseIf refreshTime > 604800000 Then
-                    errorStr = "RefreshTime > " & 604800000
+                ElseIf refreshTime > Driver.Variabile.RefreshTimeMax Then
+                    errorStr = "RefreshTime > " & Driver.Variabile.RefreshTimeMax
                     Return False
                 End If
                 out.RefreshTime = refreshTime
