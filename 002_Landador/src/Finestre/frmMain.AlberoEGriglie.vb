@@ -196,30 +196,30 @@ Namespace Finestre
                 grdDisp.AllowEditing = Not dRun
 
                 With grdVariabili
-                    .Cols(12).AllowEditing = Not dRun
-                    .Cols(14).AllowEditing = Not dRun
+                    .Cols(grdVariabiliCols.Attivo).AllowEditing = Not dRun
+                    .Cols(grdVariabiliCols.Description).AllowEditing = Not dRun
                     ' Column 4 is shown only while running. Edits to it do not mark the project
                     ' modified (see grd_AfterEdit).
-                    .Cols(4).Visible = dRun
-                    .Cols(4).Style.BackColor = mColoreColonneModificabili
+                    .Cols(grdVariabiliCols.NuovoValore).Visible = dRun
+                    .Cols(grdVariabiliCols.NuovoValore).Style.BackColor = mColoreColonneModificabili
                 End With
 
                 If dRun Then
-                    grdConnessioni.Cols(6).Style.BackColor = mColoreStandard
-                    grdConnessioni.Cols(7).Style.BackColor = mColoreStandard
-                    grdDisp.Cols(2).Style.BackColor = mColoreStandard
-                    grdDisp.Cols(6).Style.BackColor = mColoreStandard
-                    grdDisp.Cols(7).Style.BackColor = mColoreStandard
-                    grdVariabili.Cols(12).Style.BackColor = mColoreStandard
-                    grdVariabili.Cols(14).Style.BackColor = mColoreStandard
+                    grdConnessioni.Cols(grdConnessioniCols.Attivo).Style.BackColor = mColoreStandard
+                    grdConnessioni.Cols(grdConnessioniCols.Description).Style.BackColor = mColoreStandard
+                    grdDisp.Cols(grdDispositiviCols.Attivo).Style.BackColor = mColoreStandard
+                    grdDisp.Cols(grdDispositiviCols.AbilitaRefreshTime).Style.BackColor = mColoreStandard
+                    grdDisp.Cols(grdDispositiviCols.Description).Style.BackColor = mColoreStandard
+                    grdVariabili.Cols(grdVariabiliCols.Attivo).Style.BackColor = mColoreStandard
+                    grdVariabili.Cols(grdVariabiliCols.Description).Style.BackColor = mColoreStandard
                 Else
-                    grdConnessioni.Cols(6).Style.BackColor = mColoreColonneModificabili
-                    grdConnessioni.Cols(7).Style.BackColor = mColoreColonneModificabili
-                    grdDisp.Cols(2).Style.BackColor = mColoreColonneModificabili
-                    grdDisp.Cols(6).Style.BackColor = mColoreColonneModificabili
-                    grdDisp.Cols(7).Style.BackColor = mColoreColonneModificabili
-                    grdVariabili.Cols(12).Style.BackColor = mColoreColonneModificabili
-                    grdVariabili.Cols(14).Style.BackColor = mColoreColonneModificabili
+                    grdConnessioni.Cols(grdConnessioniCols.Attivo).Style.BackColor = mColoreColonneModificabili
+                    grdConnessioni.Cols(grdConnessioniCols.Description).Style.BackColor = mColoreColonneModificabili
+                    grdDisp.Cols(grdDispositiviCols.Attivo).Style.BackColor = mColoreColonneModificabili
+                    grdDisp.Cols(grdDispositiviCols.AbilitaRefreshTime).Style.BackColor = mColoreColonneModificabili
+                    grdDisp.Cols(grdDispositiviCols.Description).Style.BackColor = mColoreColonneModificabili
+                    grdVariabili.Cols(grdVariabiliCols.Attivo).Style.BackColor = mColoreColonneModificabili
+                    grdVariabili.Cols(grdVariabiliCols.Description).Style.BackColor = mColoreColonneModificabili
 
                 End If
 
@@ -227,11 +227,11 @@ Namespace Finestre
 
                     If .AddressHexFormat Then
                         ' "X4" shows addresses as four hex digits, so 255 is shown as 00FF.
-                        grdVariabili.Cols(8).Format = "X4"
+                        grdVariabili.Cols(grdVariabiliCols.Indirizzo).Format = "X4"
                         grdCommand.Cols(3).Format = "X4"
 
                     Else
-                        grdVariabili.Cols(8).Format = String.Empty
+                        grdVariabili.Cols(grdVariabiliCols.Indirizzo).Format = String.Empty
                         grdCommand.Cols(3).Format = String.Empty
 
                     End If
@@ -239,11 +239,11 @@ Namespace Finestre
                     ' The variables and commands grids are switched together so both show
                     ' addresses on the same base.
                     If .AddressStartFromZero Then
-                        grdVariabili.Cols(8).Name = "IndirizzoBase0"
+                        grdVariabili.Cols(grdVariabiliCols.Indirizzo).Name = "IndirizzoBase0"
                         grdCommand.Cols(3).Name = "IndirizzoBase0"
 
                     Else
-                        grdVariabili.Cols(8).Name = "Indirizzo"
+                        grdVariabili.Cols(grdVariabiliCols.Indirizzo).Name = "Indirizzo"
                         grdCommand.Cols(3).Name = "Indirizzo"
 
                     End If
@@ -254,7 +254,7 @@ Namespace Finestre
                     o = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
                     ' The device column is needed only in connection view, where rows from several
                     ' devices are mixed. GetUnboundValue fills it only while it is visible.
-                    grdVariabili.Cols(1).Visible = False
+                    grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = False
 
                     If bsDispositivo.DataSource Is c.Dispositivi Then bsDispositivo.DataSource = Nothing
                     bsDispositivo.DataSource = c.Dispositivi
@@ -268,7 +268,7 @@ Namespace Finestre
                     bsCommand.DataSource = o.Commands
 
                 ElseIf IsNodoConnessione(TV.SelectedNode) Then
-                    grdVariabili.Cols(1).Visible = True
+                    grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = True
                     bsCommand.DataSource = Nothing
                     bsVariabile.DataSource = Nothing
 
@@ -337,7 +337,7 @@ Namespace Finestre
             If CType(sender, C1.Win.C1FlexGrid.C1FlexGrid) Is grdVariabili Then
                 ' Column 4 edits are treated as live writes (see SetUnboundValue), so they do not
                 ' flag the project as changed.
-                If e.Col <> 4 Then mLandadorApplication.Modificato = True
+                If e.Col <> grdVariabiliCols.NuovoValore Then mLandadorApplication.Modificato = True
             Else
                 mLandadorApplication.Modificato = True
             End If
@@ -492,8 +492,8 @@ Namespace Finestre
 
 
         Private Sub grdVariabili_GetUnboundValue(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles grdVariabili.GetUnboundValue
-            If grdVariabili.Cols(1).Visible Then
-                If e.Col = 1 Then
+            If grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible Then
+                If e.Col = grdVariabiliCols.Dispositivo Then
                     With CType(grdVariabili.Rows(e.Row).DataSource, Driver.Variabile)
                         If .Dispositivo Is Nothing Then
                             ' This placeholder marks a variable with no owning device.
@@ -514,7 +514,7 @@ Namespace Finestre
             mIsColumnResizing = True
         End Sub
 
-        Dim u As Date
+        Dim mUltimoAggiornamento As Date
         Public Sub VariablesUpdate(ByVal nodoDispositivo As NodoDispositivo)
             ' Live updates are skipped while a column is being dragged. The flag is set and
             ' cleared by the resize events below.
@@ -526,12 +526,12 @@ Namespace Finestre
             If s Is nodoDispositivo OrElse s Is nodoDispositivo.Parent Then
                 Dim t As Date = Now
                 ' Refreshes closer together than 400 ms are dropped, not queued. For example,
-                ' calls at 0, 250 and 500 ms refresh at 0 and 500 only. On the first call u is
+                ' calls at 0, 250 and 500 ms refresh at 0 and 500 only. On the first call mUltimoAggiornamento is
                 ' Date.MinValue, so that call always passes.
-                If (t - u).TotalMilliseconds <= 400 Then Return
+                If (t - mUltimoAggiornamento).TotalMilliseconds <= 400 Then Return
                 bsVariabile.ResetBindings(False)
                 gridShowSort()
-                u = t
+                mUltimoAggiornamento = t
             End If
         End Sub
 

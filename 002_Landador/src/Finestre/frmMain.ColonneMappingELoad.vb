@@ -16,8 +16,8 @@ Namespace Finestre
 #Region "Impostazione Colonne Grid"
 
         ''' <summary>
-        ''' Values match the grid column indexes that setGridCaptionName uses as literals. Changing
-        ''' the order here or in the grid means updating both.
+        ''' Values match the grid column indexes. Changing the order here or in the grid means
+        ''' updating both.
         ''' </summary>
         Private Enum grdConnessioniCols
             Status = 0
@@ -67,14 +67,14 @@ Namespace Finestre
         ''' </summary>
         Private Sub setGridCaptionName()
             With grdConnessioni
-                .Cols.Item(0).Caption = Risorse.TestiCommon.Status
-                .Cols.Item(1).Caption = Risorse.TestiComuni.Nome
-                .Cols.Item(2).Caption = Risorse.TestiCommon.TipoConnessione
-                .Cols.Item(3).Caption = Risorse.TestiCommon.HostRemoto
-                .Cols.Item(4).Caption = Risorse.TestiCommon.PortaRemota
-                .Cols.Item(5).Caption = Risorse.TestiCommon.PortaCOM
-                .Cols.Item(6).Caption = Risorse.TestiComuni.Active
-                .Cols.Item(7).Caption = Risorse.TestiComuni.Descrizione
+                .Cols.Item(grdConnessioniCols.Status).Caption = Risorse.TestiCommon.Status
+                .Cols.Item(grdConnessioniCols.Name).Caption = Risorse.TestiComuni.Nome
+                .Cols.Item(grdConnessioniCols.TipoConnessione).Caption = Risorse.TestiCommon.TipoConnessione
+                .Cols.Item(grdConnessioniCols.HostRemoto).Caption = Risorse.TestiCommon.HostRemoto
+                .Cols.Item(grdConnessioniCols.PortaRemota).Caption = Risorse.TestiCommon.PortaRemota
+                .Cols.Item(grdConnessioniCols.PortaCOM).Caption = Risorse.TestiCommon.PortaCOM
+                .Cols.Item(grdConnessioniCols.Attivo).Caption = Risorse.TestiComuni.Active
+                .Cols.Item(grdConnessioniCols.Description).Caption = Risorse.TestiComuni.Descrizione
             End With
 
             With grdCommand
@@ -89,27 +89,27 @@ Namespace Finestre
             End With
 
             With grdVariabili
-                .Cols.Item(0).Caption = Risorse.TestiCommon.Status
-                .Cols.Item(1).Caption = Risorse.TestiCommon.Dispositivo
-                .Cols.Item(2).Caption = Risorse.TestiComuni.Nome
-                .Cols.Item(3).Caption = Risorse.TestiComuni.Valore
-                .Cols.Item(4).Caption = Risorse.TestiCommon.NuovoValore
-                .Cols.Item(6).Caption = Risorse.TestiCommon.LastReadTime
-                .Cols.Item(7).Caption = Risorse.TestiComuni.Tipo
-                .Cols.Item(8).Caption = Risorse.TestiComuni.Indirizzo
-                .Cols.Item(9).Caption = Risorse.TestiComuni.TipoDato
-                .Cols.Item(11).Caption = Risorse.TestiCommon.Scaled
-                .Cols.Item(12).Caption = Risorse.TestiComuni.Active
-                .Cols.Item(13).Caption = Risorse.TestiCommon.Sottoscritto
-                .Cols.Item(14).Caption = Risorse.TestiComuni.Descrizione
+                .Cols.Item(grdVariabiliCols.Status).Caption = Risorse.TestiCommon.Status
+                .Cols.Item(grdVariabiliCols.Dispositivo).Caption = Risorse.TestiCommon.Dispositivo
+                .Cols.Item(grdVariabiliCols.Name).Caption = Risorse.TestiComuni.Nome
+                .Cols.Item(grdVariabiliCols.Valore).Caption = Risorse.TestiComuni.Valore
+                .Cols.Item(grdVariabiliCols.NuovoValore).Caption = Risorse.TestiCommon.NuovoValore
+                .Cols.Item(grdVariabiliCols.LastReadTime).Caption = Risorse.TestiCommon.LastReadTime
+                .Cols.Item(grdVariabiliCols.Tipo).Caption = Risorse.TestiComuni.Tipo
+                .Cols.Item(grdVariabiliCols.Indirizzo).Caption = Risorse.TestiComuni.Indirizzo
+                .Cols.Item(grdVariabiliCols.TipoDati).Caption = Risorse.TestiComuni.TipoDato
+                .Cols.Item(grdVariabiliCols.Scaled).Caption = Risorse.TestiCommon.Scaled
+                .Cols.Item(grdVariabiliCols.Attivo).Caption = Risorse.TestiComuni.Active
+                .Cols.Item(grdVariabiliCols.Sottoscritta).Caption = Risorse.TestiCommon.Sottoscritto
+                .Cols.Item(grdVariabiliCols.Description).Caption = Risorse.TestiComuni.Descrizione
             End With
             With grdDisp
-                .Cols.Item(0).Caption = Risorse.TestiCommon.Status
-                .Cols.Item(1).Caption = Risorse.TestiComuni.Nome
-                .Cols.Item(2).Caption = Risorse.TestiComuni.Active
-                .Cols.Item(3).Caption = Risorse.TestiComuni.Indirizzo
-                .Cols.Item(6).Caption = Risorse.TestiCommon.EnableRefreshTime
-                .Cols.Item(7).Caption = Risorse.TestiComuni.Descrizione
+                .Cols.Item(grdDispositiviCols.Status).Caption = Risorse.TestiCommon.Status
+                .Cols.Item(grdDispositiviCols.Name).Caption = Risorse.TestiComuni.Nome
+                .Cols.Item(grdDispositiviCols.Attivo).Caption = Risorse.TestiComuni.Active
+                .Cols.Item(grdDispositiviCols.Indirizzo).Caption = Risorse.TestiComuni.Indirizzo
+                .Cols.Item(grdDispositiviCols.AbilitaRefreshTime).Caption = Risorse.TestiCommon.EnableRefreshTime
+                .Cols.Item(grdDispositiviCols.Description).Caption = Risorse.TestiComuni.Descrizione
             End With
 
         End Sub

@@ -65,7 +65,7 @@ Namespace Finestre
             mColoreColonneModificabili = Color.LemonChiffon
             ' Taken from column 2 before any column is recoloured, so it holds the grid's default
             ' back colour.
-            mColoreStandard = grdVariabili.Cols(2).Style.BackColor
+            mColoreStandard = grdVariabili.Cols(grdVariabiliCols.Name).Style.BackColor
             Me.TabControl.Dock = DockStyle.Fill
             grdVariabili.Dock = DockStyle.Fill
             grdDisp.Dock = DockStyle.Fill
@@ -89,17 +89,17 @@ Namespace Finestre
                 .Add(StatoEnum.LastKnowValue, MyImageList1.ImageList.Images(StatoEnum.LastKnowValue.ToString))
             End With
             ' Column 0 shows only the state icon, centred, with no text.
-            With grdVariabili.Cols(0)
+            With grdVariabili.Cols(grdVariabiliCols.Status)
                 .ImageMap = mImgVariableMap
                 .ImageAndText = False
                 .ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter
             End With
-            With grdDisp.Cols(0)
+            With grdDisp.Cols(grdDispositiviCols.Status)
                 .ImageMap = mImgVariableMap
                 .ImageAndText = False
                 .ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter
             End With
-            With grdConnessioni.Cols(0)
+            With grdConnessioni.Cols(grdConnessioniCols.Status)
                 .ImageMap = mImgVariableMap
                 .ImageAndText = False
                 .ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter
@@ -117,11 +117,11 @@ Namespace Finestre
             With grdVariabili
                 ' Columns are hidden by index, so reordering grid columns changes which ones
                 ' disappear.
-                .Cols(1).Visible = False
-                .Cols(4).Visible = False
+                .Cols(grdVariabiliCols.Dispositivo).Visible = False
+                .Cols(grdVariabiliCols.NuovoValore).Visible = False
             End With
             msStrumentiOpzioniOPC.Visible = False
-            grdVariabili.Cols(13).Visible = False
+            grdVariabili.Cols(grdVariabiliCols.Sottoscritta).Visible = False
             msStrumentiExitWithNoClient.Visible = False
             Me.TabControl.TabPages.Remove(Me.tpStato)
             ' Runs last because it refreshes texts, menus, grids and colours that the steps above
