@@ -157,9 +157,7 @@ Namespace Finestre
 #Region "Utility"
 
         Private Sub msAddModbusSlave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles msAddModbusSlave.Click, tsModbusSlave.Click
-            Dim Obj As New ModbusSlaveApplication(mLandadorApplication)
-
-            Dim frmAgg As New ModbusUI.frmMBSlave(Obj)
+            Dim frmAgg As New ModbusUI.frmMBSlave(New ModbusSlaveApplication(mLandadorApplication))
 
             If mLandadorApplication.Setting.SettingsFinestraMBSlave IsNot Nothing Then
                 frmAgg.Impostazioni = mLandadorApplication.Setting.SettingsFinestraMBSlave

@@ -24,10 +24,8 @@ Namespace Finestre
             slData.ForeColor = r2.OverrideColor
             slVer.ForeColor = r2.OverrideColor
             Dim c As Color = r.Toolstrip.BackgroundTop
-            Controlli.Drawing.Colors.DarkColor(c, 15)
             ' The splitter uses the toolstrip top colour darkened by 30.
-            Dim col As Color = Controlli.Drawing.Colors.DarkColor(c, 30)
-            Splitter.BackColor = col
+            Splitter.BackColor = Controlli.Drawing.Colors.DarkColor(c, 30)
             With grdConnessioni.Styles
                 .EmptyArea.BackColor = SystemColors.Window
                 .Normal.Border.Color = SystemColors.ControlDark
@@ -164,17 +162,17 @@ Namespace Finestre
             End With
 
             With mLandadorApplication
-                Dim n As Integer = 0
+                Dim clientConnessi As Integer = 0
                 ' With the driver stopped the application exits at once; otherwise the driver is
                 ' stopped through the same Stop menu item the user would click.
-                If n = 0 AndAlso .DriverAvviato = False Then
+                If clientConnessi = 0 AndAlso .DriverAvviato = False Then
                     uscitaDecisa = True
                     Application.Exit()
                 Else
                     If .DriverAvviato Then
                         msStop.PerformClick()
                     End If
-                    If n > 0 Then
+                    If clientConnessi > 0 Then
                         Me.mTimerChiusura = New System.Windows.Forms.Timer() With {.Interval = Me.IntervalTimerChiusura}
                         .Chiusura = True
                         e.Cancel = True
