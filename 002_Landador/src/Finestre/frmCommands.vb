@@ -223,7 +223,7 @@ Friend Class frmCommands
         If mNuova Then
             cancella()
             ' Selecting by value overrides the index that cancella just chose.
-            cmbTipo.SelectedValue = 4
+            cmbTipo.SelectedValue = CInt(ProtocolArea.OutputRegister)
         Else
             toFrm()
         End If
@@ -232,7 +232,7 @@ Friend Class frmCommands
 
     Private Sub cancella()
         ' A new command, too, is offered only the variables no other command holds.
-        For Each cmd2 As Command In mDispositivo.Commands : mVariabiliAltriComandi.AddRange(cmd2.NomeVariabili) : Next
+        For Each altroComando As Command In mDispositivo.Commands : mVariabiliAltriComandi.AddRange(altroComando.NomeVariabili) : Next
         If mIsBaseZero Then
             Me.txtIndirizzoIniziale.Value = 0
         Else
@@ -281,12 +281,12 @@ Friend Class frmCommands
             ' to two commands of the same device.
             mVariabili.Clear()
             mVariabiliAltriComandi.Clear()
-            Dim cmd2 As Command
-            For Each cmd2 In mDispositivo.Commands
-                If cmd2 IsNot mComando Then
-                    Dim NomeVar2 As String
-                    For Each NomeVar2 In cmd2.NomeVariabili
-                        mVariabiliAltriComandi.Add(NomeVar2)
+            Dim altroComando As Command
+            For Each altroComando In mDispositivo.Commands
+                If altroComando IsNot mComando Then
+                    Dim nomeVar As String
+                    For Each nomeVar In altroComando.NomeVariabili
+                        mVariabiliAltriComandi.Add(nomeVar)
                     Next
                 End If
             Next
@@ -325,10 +325,10 @@ Friend Class frmCommands
             ' Once the start is within 127 of the top of the range, the length is capped so the
             ' block cannot pass the last address; lower starts get the full 127 back. With base 1
             ' (numCo 65536) and start 65500, the maximum length becomes 37 and the end is 65536.
-            If indMin > numCo - 127 Then
+            If indMin > numCo - Driver.Command.LunghezzaMax Then
                 Me.txtLunghezza.Maximum = numCo - indMin + 1
             Else
-                Me.txtLunghezza.Maximum = 127
+                Me.txtLunghezza.Maximum = Driver.Command.LunghezzaMax
             End If
             Dim indMax As Integer = indMin + Me.txtLunghezza.IntegerValue - 1
 
