@@ -142,10 +142,10 @@ Friend Class frmConnessioni
         AcceptButton = NavigationBar.btnOK
         CancelButton = NavigationBar.btnCancel
 
-        txtRemotePort.AddMinMaxToToolTip(TT, 1, 65535)
-        txtWatchTime.AddMinMaxToToolTip(TT, 1, 600)
-        txtDelay.AddMinMaxToToolTip(TT, 0, 1000)
-        txtReadIntervalTimeout.AddMinMaxToToolTip(TT, 1, 1000)
+        txtRemotePort.AddMinMaxToToolTip(TT, Driver.Connessione.PortaRemotaMin, Driver.Connessione.PortaRemotaMax)
+        txtWatchTime.AddMinMaxToToolTip(TT, Driver.Connessione.WatchTimeMin, Driver.Connessione.WatchTimeMax)
+        txtDelay.AddMinMaxToToolTip(TT, Driver.Connessione.DelayMin, Driver.Connessione.DelayMax)
+        txtReadIntervalTimeout.AddMinMaxToToolTip(TT, Driver.Connessione.ReadIntervalTimeoutMin, Driver.Connessione.ReadIntervalTimeoutMax)
 
         NavigationBar.PerformScroll = AddressOf performScroll
     End Sub

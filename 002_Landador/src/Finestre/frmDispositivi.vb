@@ -95,11 +95,11 @@ Friend Class frmDispositivi
     Private Sub init()
         Me.AcceptButton = NavigationBar.btnOK
         Me.CancelButton = NavigationBar.btnCancel
-        txtIndirizzo.AddMinMaxToToolTip(TT, 1, 255)
-        txtTimeout.AddMinMaxToToolTip(TT, 0, 32000)
-        txtWatchTime.AddMinMaxToToolTip(TT, 1, 10 * 60)
-        txtMaxByteData.AddMinMaxToToolTip(TT, 2, 250)
-        txtRefreshTime.AddMinMaxToToolTip(TT, 0, 604800000)
+        txtIndirizzo.AddMinMaxToToolTip(TT, Driver.Dispositivo.IndirizzoMin, Driver.Dispositivo.IndirizzoMax)
+        txtTimeout.AddMinMaxToToolTip(TT, Driver.Dispositivo.TimeoutMin, Driver.Dispositivo.TimeoutMax)
+        txtWatchTime.AddMinMaxToToolTip(TT, Driver.Dispositivo.WatchTimeMin, Driver.Dispositivo.WatchTimeMax)
+        txtMaxByteData.AddMinMaxToToolTip(TT, Driver.Dispositivo.MaxByteDataMin, Driver.Dispositivo.MaxByteDataMax)
+        txtRefreshTime.AddMinMaxToToolTip(TT, Driver.Variabile.RefreshTimeMin, Driver.Variabile.RefreshTimeMax)
         ' Items are strings, so SelectedItem must be set to a string ("3", Retries.ToString) to
         ' match.
         For i As Integer = 0 To 8

@@ -171,8 +171,8 @@ Friend Class frmVariabili
         mIsBaseZero = mLandadorApplication.Progetto.OpzioniProgetto.AddressStartFromZero
 
         'Si inseriscono i range accettati a inizio tooltip
-        txtRefreshTime.AddMinMaxToToolTip(TT, Decimal.Zero, 604800000D)
-        txtLength.AddMinMaxToToolTip(TT, Decimal.One, 240)
+        txtRefreshTime.AddMinMaxToToolTip(TT, Driver.Variabile.RefreshTimeMin, Driver.Variabile.RefreshTimeMax)
+        txtLength.AddMinMaxToToolTip(TT, Decimal.One, Driver.Variabile.LengthMax)
 
         ' Sezione Indirizzi in Codice HEX/DEC
         If mLandadorApplication.Progetto.OpzioniProgetto.AddressHexFormat Then
