@@ -267,11 +267,11 @@ Friend Class frmVariabili
         txtScaledHigh.MaxValue = sOrig
         txtScaledLow.MaxValue = sOrig
 
-        ' A new variable starts from the cancella defaults. Then area value 4 is selected by
-        ' value, which overrides the index set in cancella.
+        ' A new variable starts from the cancella defaults. Then the output-register area is selected
+        ' by value, which overrides the index set in cancella.
         If mNuova Then
             cancella()
-            cmbTipo.SelectedValue = 4
+            cmbTipo.SelectedValue = CInt(ProtocolArea.OutputRegister)
         Else
             toFrm()
 
@@ -687,7 +687,7 @@ Friend Class frmVariabili
 #End Region
 
 
-#Region "Propriet"
+#Region "Proprietà"
 
     Public ReadOnly Property Variabile() As Driver.Variabile
         Get
