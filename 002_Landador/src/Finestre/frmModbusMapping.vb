@@ -102,7 +102,7 @@ Friend Class frmModbusMapping
         Dim ModbusVariable As Modbus.Variable
         Dim startIndex As UShort
         Dim startBitIndex As Integer
-        Dim ok As Boolean
+        Dim registroBitAperto As Boolean
 
         ' Nothing is added when no starting row is selected.
         If ModbusSlave.GetStartingRow(startIndex, startBitIndex) = False Then Exit Sub
@@ -143,11 +143,11 @@ Friend Class frmModbusMapping
         ' Clears the target range before the second pass writes into it.
         ModbusSlave.EliminaVariabili(AreaFilled, startIndex, newNumeroElementi)
 
-        ok = False
+        registroBitAperto = False
 
         For Each DriverVariable In variabili
-            ' ok is True while the last variable was a boolean in a register not yet full.
-            If ok = True Then
+            ' registroBitAperto is True while the last variable was a boolean in a register not yet full.
+            If registroBitAperto = True Then
                 If Not DriverVariable.TipoDati = Driver.ProtocolDataType.TYPE_BOOLEAN Then
                     '  se il tipo dati della variabile trascinata
                     '  non è Boolean e la variabile precedente lo era
@@ -156,7 +156,7 @@ Friend Class frmModbusMapping
                     ' altrimenti passo al prossimo registro modbus
                     startBitIndex = 0
                     startIndex = CType(startIndex + 1US, UShort)
-                    ok = False
+                    registroBitAperto = False
                 End If
             End If
 
@@ -178,10 +178,10 @@ Friend Class frmModbusMapping
                     If startBitIndex = 16 Then
                         startBitIndex = 0
                         startIndex = CType(startIndex + 1US, UShort)
-                        ok = False
+                        registroBitAperto = False
                     Else
                         'se sono qui ho scritto una variabile boolean nell'indirizzo startindex
-                        ok = True
+                        registroBitAperto = True
                     End If
                 Else
                     .Bit = -1
