@@ -72,11 +72,11 @@ Friend Class frmDatabaseMapping
         ' With the default system colour on the owner, the designer colours are kept.
         If Owner.BackColor = SystemColors.Control Then Return
         Dim c As Color = Owner.BackColor
-        Dim colPalette As Color = Controlli.Drawing.Colors.DarkColor(c, 15)
-        Dim colPalette1 As Color = Controlli.Drawing.Colors.DarkColor(c, 30)
-        VSplitter.BackColor = colPalette1
-        lblPnlDX.BackColor = colPalette
-        lblPnlSX.BackColor = colPalette
+        Dim col15 As Color = Controlli.Drawing.Colors.DarkColor(c, 15)
+        Dim col30 As Color = Controlli.Drawing.Colors.DarkColor(c, 30)
+        VSplitter.BackColor = col30
+        lblPnlDX.BackColor = col15
+        lblPnlSX.BackColor = col15
         Me.BackColor = c
     End Sub
 
@@ -92,12 +92,10 @@ Friend Class frmDatabaseMapping
     ''' una variabile del cablaggio è stata aggiunta al controllo, eseguiamo il map
     ''' </summary>
     Private Sub ctlDatabase_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ctlDatabase.DragDrop
-        Dim Coppia As Object = e.Data.GetData(GetType(List(Of Driver.Variabile)))
-        Dim listaVar As List(Of Driver.Variabile)
+        Dim dati As Object = e.Data.GetData(GetType(List(Of Driver.Variabile)))
         ' Drops carrying any other data type are ignored.
-        If Coppia IsNot Nothing Then
-            listaVar = DirectCast(Coppia, List(Of Driver.Variabile))
-            dragDropVar(listaVar)
+        If dati IsNot Nothing Then
+            dragDropVar(DirectCast(dati, List(Of Driver.Variabile)))
         End If
     End Sub
     Private Sub ctlDatabase_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlDatabase.TextChanged
