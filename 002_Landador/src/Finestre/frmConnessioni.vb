@@ -126,7 +126,7 @@ Friend Class frmConnessioni
 
     Private Sub cmbTipoConnessione_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTipoConnessione.SelectedIndexChanged
         ' True for the serial type: it shows the COM panel and port and hides the Ethernet panel.
-        Dim rs232 As Boolean = CBool(cmbTipoConnessione.SelectedIndex = TipiConnessione.ConnCOM)
+        Dim rs232 As Boolean = cmbTipoConnessione.SelectedIndex = TipiConnessione.ConnCOM
         pnlCOM.Visible = rs232
         lblPortaCOM.Visible = rs232
         cmbPortaCOM.Visible = rs232

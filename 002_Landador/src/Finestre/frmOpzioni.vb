@@ -97,7 +97,7 @@ Friend Class frmOpzioni
 #Region " init "
     Private Sub init()
         Me.Icon = AssemblyVersion.Icon
-        Me.AcceptButton = CType(NavigationBar.btnOK, IButtonControl)
+        Me.AcceptButton = NavigationBar.btnOK
         Me.CancelButton = NavigationBar.btnCancel
 
         Utils.ControlUtils.SetDataSourceCombo(cmbDateTimeFormatIndex, UtilityConfig.Config.DateTimeFormats)
