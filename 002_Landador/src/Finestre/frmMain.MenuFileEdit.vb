@@ -487,9 +487,7 @@ Namespace Finestre
                             ' not from the grid rows' owner.
                             Dim disp As Driver.Dispositivo = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
                             For row As Integer = sel.BottomRow To sel.TopRow Step -1
-                                Dim cmd As Driver.Command = _
-                                    CType(grdCommand.Rows(row).DataSource, Driver.Command)
-                                disp.Commands.Remove(cmd)
+                                disp.Commands.Remove(CType(grdCommand.Rows(row).DataSource, Driver.Command))
                             Next
                         End If
                         bsCommand.ResetBindings(False)
@@ -510,8 +508,7 @@ Namespace Finestre
                         Dim sel As C1.Win.C1FlexGrid.CellRange = grdConnessioni.Selection
                         If sel.IsValid Then
                             For row As Integer = sel.BottomRow To sel.TopRow Step -1
-                                Dim conn As Driver.Connessione = CType(grdConnessioni.Rows(row).DataSource, Driver.Connessione)
-                                eliminaConnessione(GetNodoConnessione(conn))
+                                eliminaConnessione(GetNodoConnessione(CType(grdConnessioni.Rows(row).DataSource, Driver.Connessione)))
                             Next
 
                         End If
