@@ -38,12 +38,12 @@ Partial Friend Class frmMain
     Public Property FileRecenti() As List(Of String)
         Get
             Dim ris As New List(Of String)
-            Dim lim As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
-            For i As Integer = 0 To lim.Count - 1
+            Dim voci As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
+            For i As Integer = 0 To voci.Count - 1
                 ' Strips the five-character "NN - " prefix that getFileRecenteText adds, e.g. "03
                 ' - C:\p.prj" gives "C:\p.prj". The prefix is five characters only while the index
                 ' has two digits (99 or less).
-                ris.Add(lim(i).Text.Substring(5))
+                ris.Add(voci(i).Text.Substring(5))
             Next
             Return ris
         End Get
@@ -54,7 +54,7 @@ Partial Friend Class frmMain
             Dim nuovo As ToolStripItem
             Dim newnomefile As String
 
-            Dim lim As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
+            Dim voci As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
             For j As Integer = 0 To value.Count - 1
                 newnomefile = value.Item(j).ToString
                 If newnomefile.Length > 0 AndAlso IO.File.Exists(newnomefile) Then
@@ -64,7 +64,7 @@ Partial Friend Class frmMain
                     ' Inserting at i keeps the order of value and puts the new entries ahead of
                     ' any items already in the menu. Empty or missing files are skipped, and i
                     ' grows only when an entry is added, so numbering has no gaps.
-                    lim.Insert(i, nuovo)
+                    voci.Insert(i, nuovo)
                     i += 1
                 End If
             Next
@@ -75,35 +75,35 @@ Partial Friend Class frmMain
 
 
         ' Aggiorna la lista e le shortcut
-        Dim lim As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
+        Dim voci As ToolStripItemCollection = Me.msFileProgettiRecenti.DropDownItems
         nuovo = New ToolStripMenuItem
         nuovo.Text = getFileRecenteText(1, nomeFile)
         AddHandler nuovo.Click, mEventHandlerFileRecenti
-        lim.Insert(0, nuovo)
+        voci.Insert(0, nuovo)
 
         ' After the insert at 0, an older entry at index i still shows its previous number, which
         ' is i. A match therefore finds an earlier copy of the same file. Going backwards keeps
         ' RemoveAt from skipping items, and index 0 is excluded so the new entry stays.
-        For i As Integer = lim.Count - 1 To 1 Step -1
-            If lim(i).Text = getFileRecenteText(i, nomeFile) Then
+        For i As Integer = voci.Count - 1 To 1 Step -1
+            If voci(i).Text = getFileRecenteText(i, nomeFile) Then
                 ' The handler is detached before the item is removed. This matches because every
                 ' item shares the single mEventHandlerFileRecenti delegate.
-                RemoveHandler lim(i).Click, mEventHandlerFileRecenti
-                lim.RemoveAt(i)
+                RemoveHandler voci(i).Click, mEventHandlerFileRecenti
+                voci.RemoveAt(i)
             End If
         Next
 
         ' Aggiorna gli indici
-        For i As Integer = 1 To lim.Count - 1
+        For i As Integer = 1 To voci.Count - 1
             ' Renumbers the remaining entries from 2 upwards, after the new entry numbered 1.
-            lim(i).Text = getFileRecenteText(i + 1, lim(i).Text.Substring(5))
+            voci(i).Text = getFileRecenteText(i + 1, voci(i).Text.Substring(5))
         Next
 
         ' Each call adds at most one entry, so the list reaches 21 only right after an insert. The
         ' entry at MAX_FILE_RECENTI is then dropped.
-        If lim.Count = 21 Then
-            RemoveHandler lim(MAX_FILE_RECENTI).Click, mEventHandlerFileRecenti
-            lim.RemoveAt(MAX_FILE_RECENTI)
+        If voci.Count = 21 Then
+            RemoveHandler voci(MAX_FILE_RECENTI).Click, mEventHandlerFileRecenti
+            voci.RemoveAt(MAX_FILE_RECENTI)
         End If
     End Sub
 
