@@ -530,7 +530,6 @@ Friend Class frmVariabili
     Private Sub toFrm()
         Dim v As Driver.Variabile
         Dim s As Driver.Scaling
-        Dim vv As String
 
         v = mVariabile
 
@@ -561,14 +560,10 @@ Friend Class frmVariabili
         s = mVariabile.Scaling
         chkScalingEnabled.Checked = s.Enabled
 
-        vv = s.RowHigh.ToString
-        txtRowHigh.Text = vv
-        vv = s.RowLow.ToString
-        txtRowLow.Text = vv
-        vv = s.ScaledHigh.ToString
-        txtScaledHigh.Text = vv
-        vv = s.ScaledLow.ToString
-        txtScaledLow.Text = vv
+        txtRowHigh.Text = s.RowHigh.ToString
+        txtRowLow.Text = s.RowLow.ToString
+        txtScaledHigh.Text = s.ScaledHigh.ToString
+        txtScaledLow.Text = s.ScaledLow.ToString
 
         ' The freshly loaded state counts as unmodified.
         modifica(False)
