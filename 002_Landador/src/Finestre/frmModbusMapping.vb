@@ -76,14 +76,12 @@ Friend Class frmModbusMapping
     End Sub
 
     Private Sub ModbusSlave_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ModbusSlave.DragDrop
-        Dim o As Object
+        Dim dati As Object
         ' Only a List(Of Variabile) payload is used. Any other dropped data is ignored.
-        o = e.Data.GetData(GetType(System.Collections.Generic.List(Of Landador.Driver.Variabile)))
+        dati = e.Data.GetData(GetType(System.Collections.Generic.List(Of Landador.Driver.Variabile)))
 
-        If o Is Nothing = False Then
-            Dim list As System.Collections.Generic.List(Of Landador.Driver.Variabile)
-            list = CType(o, System.Collections.Generic.List(Of Landador.Driver.Variabile))
-            dragDropVar(list)
+        If dati Is Nothing = False Then
+            dragDropVar(CType(dati, System.Collections.Generic.List(Of Landador.Driver.Variabile)))
         End If
     End Sub
 
