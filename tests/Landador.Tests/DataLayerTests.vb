@@ -92,7 +92,7 @@ Public Class DataLayerTests
   Public Sub FileDiTesto_UpdateRiscriveIlCampo()
     Using dl As DataLayer = DataLayerFactory.GetInstance(DatabaseTypes.TextFile, stringa(DatabaseTypes.TextFile), False)
       dl.Open()
-      esegui(dl, "CREATE TABLE [{0}] ([ID] {1} NOT NULL, [Nome] {1} NULL, [Valore] {1} NULL)", "Dueve", dl.GetSqlDatatype(DatabaseDataType.db_integer, 0))
+      esegui(dl, "CREATE TABLE [{0}] ([ID] {1} NOT NULL, [Nome] {1} NULL, [Valore] {1} NULL)", "Dueve", dl.GetSqlDatatype(DatabaseDataType.INT32, 0))
       esegui(dl, "INSERT INTO [Dueve] VALUES (1;""a;b"";NULL)")
       esegui(dl, "UPDATE {1} SET {0} = {2}", "Valore", "Dueve", "7.5")
       Dim row As DataRow = primaRiga(dl, "Dueve").Rows(0)

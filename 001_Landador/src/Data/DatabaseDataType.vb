@@ -14,8 +14,6 @@ Namespace Data
     [DOUBLE] = 6
     [STRING] = 7
     db_datetime = 8
-    db_integer = INT32
-    [Integer] = INT32
   End Enum
 
 End Namespace

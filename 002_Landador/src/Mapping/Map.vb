@@ -40,7 +40,6 @@ Namespace Mapping
     ''' </summary>
     Public Enum Quality
         Good = 0
-        Good_OK = Good
         Bad = 1
         Invalid = 2
     End Enum

@@ -173,8 +173,8 @@ Namespace Database.Driver
     End Property
 
     Public Function IsPresent(ByVal name As String) As Boolean
-      For Each obj As Dispositivo In Me.Dispositivi
-        If obj.Name = name Then Return True
+      For Each disp As Dispositivo In Me.Dispositivi
+        If disp.Name = name Then Return True
       Next
       Return False
     End Function
@@ -198,8 +198,7 @@ Namespace Database.Driver
       Dim ser As New XmlSerializer(Me.GetType)
       ser.Serialize(oStream, Me)
       oStream.Position = 0
-      Dim oClone As Connessione = CType(ser.Deserialize(oStream), Connessione)
-      Return oClone
+      Return CType(ser.Deserialize(oStream), Connessione)
     End Function
 
 #End Region
@@ -270,7 +269,7 @@ Namespace Database.Driver
             Case DatabaseTypes.PostgreSQL
               mDataLayer = DataLayerFactory.GetInstance(Landador.Data.Layer.DatabaseTypes.PostgreSQL, mStringaConnessione, False)
           End Select
-          ' mConn is declared WithEvents, so this assignment hooks StateChange to mConn_Connected.
+          ' mConn is declared WithEvents, so this assignment hooks StateChange to mConn_StateChange.
           mConn = mDataLayer.Connection
           mDataLayer.ReRaiseException = True
         End If
@@ -286,7 +285,7 @@ Namespace Database.Driver
       Connetti()
     End Sub
 
-    Private Sub mConn_Connected(ByVal sender As Object, ByVal e As System.Data.StateChangeEventArgs) Handles mConn.StateChange
+    Private Sub mConn_StateChange(ByVal sender As Object, ByVal e As System.Data.StateChangeEventArgs) Handles mConn.StateChange
       Logger.WriteTrace(testoLog(Global.Landador.Risorse.TestiDatabase.StatoConnessione.FormatWith(e.CurrentState)), True)
 
       Select Case e.CurrentState
@@ -346,15 +345,14 @@ Namespace Database.Driver
       Else
         ' The connection is already open, so no StateChange event will arrive. A synthetic Open
         ' event is passed to the handler so that Status becomes Connesso and reaches the devices.
-        Dim dummy As New StateChangeEventArgs(ConnectionState.Open, ConnectionState.Open)
-        mConn_Connected(Nothing, dummy)
+        mConn_StateChange(Nothing, New StateChangeEventArgs(ConnectionState.Open, ConnectionState.Open))
       End If
       Try
         'Parte il Sincronizzatore delle variabili
-        For Each obj As Dispositivo In mDispositivi
-          If obj.Attivo Then
-            CreateTable(obj)
-            obj.StartSyncTimer()
+        For Each disp As Dispositivo In mDispositivi
+          If disp.Attivo Then
+            CreateTable(disp)
+            disp.StartSyncTimer()
           End If
         Next
 
@@ -374,8 +372,8 @@ Namespace Database.Driver
       ' directly here; the public Status below then raises the event and propagates outside the
       ' lock.
       SyncLock mSyncLock
-        For Each obj In mDispositivi
-          obj.StopSyncTimer()
+        For Each disp In mDispositivi
+          disp.StopSyncTimer()
         Next
         mStato = StatoEnum.Disconnesso
         tmrErrore.Stop()
@@ -475,13 +473,13 @@ Namespace Database.Driver
         ' Index 0 is the timestamp column, already filled from the timestamp argument. The INSERT
         ' has no column list, so values must follow the Variabili order exactly.
         For i As Integer = 1 To dispositivo.Variabili.Count - 1
-          Dim obj As Variabile = dispositivo.Variabili.Item(i)
+          Dim var As Variabile = dispositivo.Variabili.Item(i)
           Dim proj As DatabaseProject = Parent.Project 'ottimizzo oggetti  mParent.Project è un (mc as Project)
 
-          If proj.DictionaryVars.ContainsKey(obj) Then
+          If proj.DictionaryVars.ContainsKey(var) Then
             Dim sqlValue As String = "NULL"
-            ' Only a Good_OK mapping writes the value; any other quality stores NULL.
-            If proj.DictionaryVars.Item(obj).Map1.GetQuality() = Quality.Good_OK Then sqlValue = getSqlStringValue(obj, obj.Value)
+            ' Only a Good mapping writes the value; any other quality stores NULL.
+            If proj.DictionaryVars.Item(var).Map1.GetQuality() = Quality.Good Then sqlValue = getSqlStringValue(var, var.Value)
             valuesList &= sqlValue
           Else
             valuesList &= "NULL"
@@ -519,7 +517,7 @@ Namespace Database.Driver
           Logger.WriteError(testoLog(dispositivo, DL.LastError), True)
         Else
           'Updata il timestamp del dispositivo
-          dispositivo.Variabili.GetFromName("Timestamp").Value = timestamp
+          dispositivo.Variabili.GetFromName(Variabile.TimestampName).Value = timestamp
           ' This gives the current culture's "G" form plus milliseconds, for example
           ' "...14:03:07.250".
           Dim str As String = timestamp.ToString("G") & "." & timestamp.ToString("fff")
@@ -585,7 +583,7 @@ Namespace Database.Driver
 
       Try
         For i As Integer = 0 To dispositivo.Variabili.Count - 1
-          Dim obj As Variabile = dispositivo.Variabili.Item(i)
+          Dim var As Variabile = dispositivo.Variabili.Item(i)
 
           ' For two-way devices, column 0 is the ID, written as 1 so that UpdateFirstRow's WHERE
           ' [ID]=1 finds this row.
@@ -593,9 +591,9 @@ Namespace Database.Driver
             valuesList &= "1"
           Else
             Dim proj As DatabaseProject = Parent.Project 'ottimizzo oggetti  mParent.Project è un (mc as Project)
-            If proj.DictionaryVars.ContainsKey(obj) Then
+            If proj.DictionaryVars.ContainsKey(var) Then
               Dim sqlValue As String = "NULL"
-              If proj.DictionaryVars.Item(obj).Map1.GetQuality() = Quality.Good_OK Then sqlValue = getSqlStringValue(obj, obj.Value)
+              If proj.DictionaryVars.Item(var).Map1.GetQuality() = Quality.Good Then sqlValue = getSqlStringValue(var, var.Value)
               valuesList &= sqlValue
             Else
               valuesList &= "NULL"
@@ -731,7 +729,7 @@ Namespace Database.Driver
       Dim type As Landador.Data.DatabaseDataType
       Dim datatype As String
       If dispositivo.BidirectionalUpdate Then
-        datatype = mDataLayer.GetSqlDatatype(Landador.Data.DatabaseDataType.db_integer, 0)
+        datatype = mDataLayer.GetSqlDatatype(Landador.Data.DatabaseDataType.INT32, 0)
         If mTipoConnessione = DatabaseTypes.TextFile Then
           sqlCreate = "CREATE TABLE [{0}] ([ID] <TIPO> NOT NULL{1})"
         Else
@@ -750,13 +748,13 @@ Namespace Database.Driver
 
       Dim values As String = String.Empty
       For i As Integer = skipVar To dispositivo.Variabili.Count - 1
-        Dim obj As Variabile = dispositivo.Variabili(i)
-        type = CType(obj.TipoDati, Landador.Data.DatabaseDataType)
-        datatype = mDataLayer.GetSqlDatatype(type, obj.Length)
+        Dim var As Variabile = dispositivo.Variabili(i)
+        type = CType(var.TipoDati, Landador.Data.DatabaseDataType)
+        datatype = mDataLayer.GetSqlDatatype(type, var.Length)
         If i = 0 Then
-          values &= ", [{0}] {1} NULL".FormatWith(obj.Name, datatype)
+          values &= ", [{0}] {1} NULL".FormatWith(var.Name, datatype)
         Else
-          values &= ", [{0}] {1} NULL".FormatWith(obj.Name, datatype)
+          values &= ", [{0}] {1} NULL".FormatWith(var.Name, datatype)
         End If
       Next
       Dim sql As String = sqlCreate.FormatWith(dispositivo.Name, values)
@@ -784,8 +782,8 @@ Namespace Database.Driver
 
     Public Function TableExist(ByVal name As String) As Boolean
       Dim tables As List(Of String) = getTablesUpper()
-      For Each obj As String In tables
-        If obj = name Then Return True
+      For Each table As String In tables
+        If table = name Then Return True
       Next
       Return False
     End Function

@@ -172,7 +172,7 @@ Friend Class frmVariabili : Inherits Form
 
     Private Sub cancella()
         txtNome.Text = String.Empty
-        cmbDataType.SelectedValue = DatabaseDataType.Integer
+        cmbDataType.SelectedValue = DatabaseDataType.INT32
         txtLunghezza.SetValue(32)
         txtDescrizione.Text = String.Empty
     End Sub
