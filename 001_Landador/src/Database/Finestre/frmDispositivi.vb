@@ -117,32 +117,32 @@ Public Class frmDispositivi
             applicaDriverAvviato()
 
             With mDispositivo
-                Dim bidirectionalUpdateChanged As Boolean = .BidirectionalUpdate
+                Dim oldBidirectionalUpdate As Boolean = .BidirectionalUpdate
 
                 .SamplingTime = CType(cmbSamplingTime.SelectedValue, SyncTimer.Intervals)
 
                 .BidirectionalUpdate = chkBidirectionalUpdate.Checked
                 .BidirectionalUpdateInterval = CType(cmbBidirectionalUpdate.SelectedValue, SyncTimer.Intervals)
 
-                ' A bidirectional device keeps an "ID" variable of TipoDati 3, and a sampled one
-                ' keeps a "Timestamp" variable of TipoDati 8. Switching mode removes the other
+                ' A bidirectional device keeps an "ID" variable of TipoDati INT32, and a sampled one
+                ' keeps a "Timestamp" variable of TipoDati db_datetime. Switching mode removes the other
                 ' mode's variable and adds the needed one at index 0. If one with the right name
                 ' and type already exists, it is kept where it is.
-                If .BidirectionalUpdate <> bidirectionalUpdateChanged Then
+                If .BidirectionalUpdate <> oldBidirectionalUpdate Then
                     Dim v As Driver.Variabile
                     Dim needAdd As Boolean
 
                     If .BidirectionalUpdate Then
-                        v = .Variabili.GetFromName("Timestamp")
+                        v = .Variabili.GetFromName(Driver.Variabile.TimestampName)
                         If Not v Is Nothing Then
                             'Mi libero dalla variabile Timestamp, che diventa ora non valida.
                             .Variabili.Remove(v)
                         End If
 
-                        v = .Variabili.GetFromName("ID")
+                        v = .Variabili.GetFromName(Driver.Variabile.IDName)
                         If v Is Nothing Then
                             needAdd = True
-                        ElseIf v.TipoDati <> 3 Then
+                        ElseIf v.TipoDati <> Data.DatabaseDataType.INT32 Then
                             'Il tipo di dati non è quello necessario per avere un'identificativo numerico autoincrementante.
                             'Modifico il driver perchè sia in grado di gestire questa situazione.
                             .Variabili.Remove(v)
@@ -151,21 +151,21 @@ Public Class frmDispositivi
 
                         If needAdd Then
                             v = New Driver.Variabile()
-                            v.Name = "ID"
-                            v.TipoDati = 3
+                            v.Name = Driver.Variabile.IDName
+                            v.TipoDati = Data.DatabaseDataType.INT32
                             .Variabili.Insert(0, v)
                         End If
                     Else
-                        v = .Variabili.GetFromName("ID")
+                        v = .Variabili.GetFromName(Driver.Variabile.IDName)
                         If Not v Is Nothing Then
                             'Mi libero dalla variabile ID, che diventa ora non valida.
                             .Variabili.Remove(v)
                         End If
 
-                        v = .Variabili.GetFromName("Timestamp")
+                        v = .Variabili.GetFromName(Driver.Variabile.TimestampName)
                         If v Is Nothing Then
                             needAdd = True
-                        ElseIf v.TipoDati <> 8 Then
+                        ElseIf v.TipoDati <> Data.DatabaseDataType.db_datetime Then
                             'Il tipo di dati non è quello necessario per avere un timestamp
                             .Variabili.Remove(v)
                             needAdd = True
@@ -173,8 +173,8 @@ Public Class frmDispositivi
 
                         If needAdd Then
                             v = New Driver.Variabile()
-                            v.Name = "Timestamp"
-                            v.TipoDati = 8
+                            v.Name = Driver.Variabile.TimestampName
+                            v.TipoDati = Data.DatabaseDataType.db_datetime
                             .Variabili.Insert(0, v)
                         End If
                     End If
@@ -234,11 +234,8 @@ Public Class frmDispositivi
         Dim availableTriggerVariables As List(Of String) = mConnessione.Parent.Project.GetListOfTriggers
         ControlUtils.LoadComboBox(cmbCampSuTrigger, availableTriggerVariables.ToArray) 'Carico le variabili valide su cui montare il trigger
 
-        Dim intervals As DataTable = SyncTimer.GetIntervalsDataTable()
-
-        ControlUtils.SetDataSourceCombo(cmbSamplingTime, intervals)
-        Dim bidirectionalUpdateIntervals As DataTable = getIntervalsDataTable()
-        ControlUtils.SetDataSourceCombo(cmbBidirectionalUpdate, bidirectionalUpdateIntervals)
+        ControlUtils.SetDataSourceCombo(cmbSamplingTime, SyncTimer.GetIntervalsDataTable())
+        ControlUtils.SetDataSourceCombo(cmbBidirectionalUpdate, getIntervalsDataTable())
 
         ' The order of these items fixes the indices read by applica and getNewDisp.
         With cmbTriggerMode.Items
@@ -395,12 +392,12 @@ Public Class frmDispositivi
         ' A new device starts with exactly one key variable, chosen by the update mode.
         If disp.BidirectionalUpdate Then
             var = New Driver.Variabile()
-            var.Name = "ID"
-            var.TipoDati = 3
+            var.Name = Driver.Variabile.IDName
+            var.TipoDati = Data.DatabaseDataType.INT32
         Else
             var = New Driver.Variabile()
-            var.Name = "Timestamp"
-            var.TipoDati = 8
+            var.Name = Driver.Variabile.TimestampName
+            var.TipoDati = Data.DatabaseDataType.db_datetime
         End If
 
         disp.Variabili.Add(var)
