@@ -61,15 +61,15 @@ Partial Public Class frmDatabaseMain
     Private mUpdateVar As Boolean = False
 
     Private mImgVariableMap As New Hashtable
-    Private mColoreModifica As Color = Color.FromArgb(CType(255, Byte), CType(255, Byte), CType(192, Byte))
+    Private mColoreModifica As Color = Color.FromArgb(255, 255, 192)
     Private mColoreReadonly As Color = SystemColors.Window
     Private mStileModifica As C1.Win.C1FlexGrid.CellStyle
     Private mStileReadonly As C1.Win.C1FlexGrid.CellStyle
 
-    Private mLeft2 As Integer
-    Private mTop2 As Integer
-    Private mWidth2 As Integer
-    Private mHeight2 As Integer
+    Private mLeft As Integer
+    Private mTop As Integer
+    Private mWidth As Integer
+    Private mHeight As Integer
 
     Private mSettingsReaded As Boolean = False
     Private mStatoFinestra As FormWindowState = FormWindowState.Normal
@@ -95,14 +95,14 @@ Partial Public Class frmDatabaseMain
     ''' </summary>
     Public Property Impostazioni() As ImpostazioniFinestraDatabase
         Get
-            Dim mid As New ImpostazioniFinestraDatabase
+            Dim impostazioniFinestra As New ImpostazioniFinestraDatabase
 
-            With mid
+            With impostazioniFinestra
                 .WindowState = Me.WindowState
-                .Left = mLeft2
-                .Top = mTop2
-                .Width = mWidth2
-                .Height = mHeight2
+                .Left = mLeft
+                .Top = mTop
+                .Width = mWidth
+                .Height = mHeight
                 .PosSplitter = Me.Splitter.SplitPosition
 
                 Dim i As Integer
@@ -122,7 +122,7 @@ Partial Public Class frmDatabaseMain
                 Next
             End With
 
-            Return mid
+            Return impostazioniFinestra
         End Get
         Set(ByVal value As ImpostazioniFinestraDatabase)
             With value
@@ -157,13 +157,13 @@ Partial Public Class frmDatabaseMain
             ' Windows reports -32000 as the position of a minimized window; that value is never
             ' saved.
             If Left <> -32000 Then
-                mLeft2 = Left
+                mLeft = Left
             End If
             If Top <> -32000 Then
-                mTop2 = Top
+                mTop = Top
             End If
-            mWidth2 = Width
-            mHeight2 = Height
+            mWidth = Width
+            mHeight = Height
         End If
 
         mStatoFinestra = WindowState
@@ -179,10 +179,8 @@ Partial Public Class frmDatabaseMain
             If grdVariabili.Selection.IsValid Then
                 ' ReDim takes the upper bound. Rows 2..4 give an array of 3.
                 ReDim v(grdVariabili.Selection.BottomRow - grdVariabili.Selection.TopRow)
-                Dim v2 As Variabile
                 For i As Integer = 0 To v.Length - 1
-                    v2 = CType(grdVariabili.Rows(grdVariabili.Selection.TopRow + i).DataSource, Variabile)
-                    v(i) = v2
+                    v(i) = CType(grdVariabili.Rows(grdVariabili.Selection.TopRow + i).DataSource, Variabile)
                 Next
             End If
             Return v
@@ -198,10 +196,9 @@ Partial Public Class frmDatabaseMain
             Dim d(-1) As Dispositivo
             If r.IsValid Then
                 ReDim d(r.BottomRow - r.TopRow)
-                Dim i As Integer, d2 As Dispositivo
+                Dim i As Integer
                 For i = 0 To d.Length - 1
-                    d2 = CType(grdDisp.Rows(r.TopRow + i).DataSource, Dispositivo)
-                    d(i) = d2
+                    d(i) = CType(grdDisp.Rows(r.TopRow + i).DataSource, Dispositivo)
                 Next
             End If
             Return d
@@ -862,15 +859,15 @@ Partial Public Class frmDatabaseMain
         Dim disp As Dispositivo
         Dim conn As Connessione = Nothing
         Dim rVar As Integer
-        Dim cReadOnly As Color = Color.LemonChiffon
+        Dim cModificabile As Color = Color.LemonChiffon
         Dim cOrig As Color
         Dim s As C1.Win.C1FlexGrid.CellStyle
 
         ' Remembered before rebinding so the same variable row can be reselected afterwards.
         rVar = grdVariabili.Row     'per restore selezione varibile
 
-        ' Column 1's back colour is the neutral colour restored while the driver runs.
-        cOrig = grdVariabili.Cols(1).Style.BackColor
+        ' The Name column's back colour is the neutral colour restored while the driver runs.
+        cOrig = grdVariabili.Cols(grdVariabiliCols.Name).Style.BackColor
         s = grdVariabili.Styles("PrimaRiga")
 
         Try
@@ -878,28 +875,27 @@ Partial Public Class frmDatabaseMain
             grdConnessioni.AllowEditing = Not mLandadorApplication.DriverAvviato
             grdDisp.AllowEditing = Not mLandadorApplication.DriverAvviato
             grdVariabili.AllowEditing = Not mLandadorApplication.DriverAvviato
-            grdVariabili.Cols(4).AllowEditing = Not mLandadorApplication.DriverAvviato
+            grdVariabili.Cols(grdVariabiliCols.Description).AllowEditing = Not mLandadorApplication.DriverAvviato
 
-            ' The numbers are column positions: Attivo/Description in the connection grid,
-            ' Attivo/Description in the device grid, Description in the variable grid. They must
-            ' be changed if columns are reordered.
+            ' The editable columns: Attivo/Description in the connection and device grids,
+            ' Description in the variable grid.
             If mLandadorApplication.DriverAvviato Then
-                grdConnessioni.Cols(4).Style.BackColor = cOrig
-                grdConnessioni.Cols(5).Style.BackColor = cOrig
+                grdConnessioni.Cols(grdConnessioniCols.Attivo).Style.BackColor = cOrig
+                grdConnessioni.Cols(grdConnessioniCols.Description).Style.BackColor = cOrig
 
-                grdDisp.Cols(2).Style.BackColor = cOrig
-                grdDisp.Cols(8).Style.BackColor = cOrig
+                grdDisp.Cols(grdDispositiviCols.Attivo).Style.BackColor = cOrig
+                grdDisp.Cols(grdDispositiviCols.Description).Style.BackColor = cOrig
 
-                grdVariabili.Cols(4).Style.BackColor = cOrig
+                grdVariabili.Cols(grdVariabiliCols.Description).Style.BackColor = cOrig
             Else
                 ' The editable columns are shown in LemonChiffon only while editing is allowed.
-                grdConnessioni.Cols(4).Style.BackColor = cReadOnly
-                grdConnessioni.Cols(5).Style.BackColor = cReadOnly
+                grdConnessioni.Cols(grdConnessioniCols.Attivo).Style.BackColor = cModificabile
+                grdConnessioni.Cols(grdConnessioniCols.Description).Style.BackColor = cModificabile
 
-                grdDisp.Cols(2).Style.BackColor = cReadOnly
-                grdDisp.Cols(8).Style.BackColor = cReadOnly
+                grdDisp.Cols(grdDispositiviCols.Attivo).Style.BackColor = cModificabile
+                grdDisp.Cols(grdDispositiviCols.Description).Style.BackColor = cModificabile
 
-                grdVariabili.Cols(4).Style.BackColor = cReadOnly
+                grdVariabili.Cols(grdVariabiliCols.Description).Style.BackColor = cModificabile
             End If
 
 
@@ -909,7 +905,7 @@ Partial Public Class frmDatabaseMain
                 conn = CType(TV.SelectedNode.Parent, NodoConnessione).Connessione
                 disp = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
                 'aggiorna visibilità colonna 0
-                grdVariabili.Cols(0).Visible = False
+                grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = False
 
                 ' Rebinds the device grid only when the connection changes, so it is not rebuilt
                 ' on every selection inside one connection.
@@ -1113,10 +1109,9 @@ Partial Public Class frmDatabaseMain
         End If
 
         If e.Col = grdVariabiliCols.Lunghezza Then
-            If v.TipoDati = 7 Then
+            If v.TipoDati = Data.DatabaseDataType.STRING Then
                 'In BitMask il valore di default 
                 e.Value = v.LengthToString
-                Dim driverAvviato As Boolean = mLandadorApplication.DriverAvviato
             End If
         End If
 
@@ -1361,10 +1356,10 @@ Partial Public Class frmDatabaseMain
         Me.grdConnessioni.Dock = DockStyle.Fill
 
         'modifica altezza prima riga
-        Dim deltaHeight As Integer = grdVariabili.Rows(0).HeightDisplay * 2
-        grdVariabili.Rows(0).HeightDisplay = deltaHeight
-        grdConnessioni.Rows(0).HeightDisplay = deltaHeight
-        grdDisp.Rows(0).HeightDisplay = deltaHeight
+        Dim headerHeight As Integer = grdVariabili.Rows(0).HeightDisplay * 2
+        grdVariabili.Rows(0).HeightDisplay = headerHeight
+        grdConnessioni.Rows(0).HeightDisplay = headerHeight
+        grdDisp.Rows(0).HeightDisplay = headerHeight
 
         'Impostazione Mappa tra StatoDevice e ImageList Index
         mImgVariableMap.Add(StatoEnum.Disconnesso, MyImageList1.ImageList.Images(StatoEnum.Disconnesso.ToString))
@@ -1558,19 +1553,19 @@ Partial Public Class frmDatabaseMain
                 If selezionato AndAlso Me.ActiveControl Is grdVariabili Then
                     'seleziona l'offset
                     Dim r As C1.Win.C1FlexGrid.CellRange = grdVariabili.Selection
-                    ' nBidir is 1 for every device: the first variable row (row 1) holds the table's
+                    ' nRigheChiave is 1 for every device: the first variable row (row 1) holds the table's
                     ' key, Timestamp or, when the device is bidirectional, ID, and stays fixed. It
                     ' can't be deleted, and no row may move up into it.
-                    Dim nBidir As Integer = 1
+                    Dim nRigheChiave As Integer = 1
 
                     'stabilisce se si può eseguire lo shift
-                    abilItem = (r.IsValid AndAlso r.TopRow > nBidir)
+                    abilItem = (r.IsValid AndAlso r.TopRow > nRigheChiave)
                     ' Moving up needs a row above the selection that may itself move, so the top row
                     ' must be 3 or more.
-                    Dim muoviSu As Boolean = (r.IsValid AndAlso r.TopRow > (1 + nBidir))
+                    Dim muoviSu As Boolean = (r.IsValid AndAlso r.TopRow > (1 + nRigheChiave))
                     ' Moving down needs a row below the selection, so BottomRow must be under the
                     ' last row.
-                    Dim muoviGiu As Boolean = (r.IsValid AndAlso r.TopRow > nBidir AndAlso r.BottomRow < grdVariabili.Rows.Count - 1)
+                    Dim muoviGiu As Boolean = (r.IsValid AndAlso r.TopRow > nRigheChiave AndAlso r.BottomRow < grdVariabili.Rows.Count - 1)
 
                     'abilita o meno shift della riga verso l'alto o verso il basso
                     cmSu.Visible = muoviSu

@@ -123,7 +123,7 @@ Friend Class frmVariabili : Inherits Form
             CancelButton = .btnCancel
         End With
 
-        txtLunghezza.AddMinMaxToToolTip(TT, 1, 2 ^ 10)
+        txtLunghezza.AddMinMaxToToolTip(TT, Driver.Variabile.LengthMin, Driver.Variabile.LengthMax)
 
         With modMain.Config
             SetDataSourceCombo(cmbDataType, .Definition.ElencoTipoDati)
@@ -189,7 +189,7 @@ Friend Class frmVariabili : Inherits Form
             txtLunghezza.SetValue(.Length)
             txtDescrizione.Text = .Description
             ' The key column is locked: "Timestamp" without bidirectional update, "ID" with it.
-            If (Not .Dispositivo.BidirectionalUpdate AndAlso .Name = "Timestamp") OrElse (.Dispositivo.BidirectionalUpdate AndAlso .Name = "ID") Then
+            If (Not .Dispositivo.BidirectionalUpdate AndAlso .Name = Driver.Variabile.TimestampName) OrElse (.Dispositivo.BidirectionalUpdate AndAlso .Name = Driver.Variabile.IDName) Then
                 txtNome.Enabled = False
                 cmbDataType.Enabled = False
             End If
