@@ -122,10 +122,9 @@ Public Class DatabaseControl
     Public Sub EliminaVariabili(numeroVariabili As Integer)
         Dim i As Integer = mMouseRow
         For y As Integer = 0 To numeroVariabili - 1
-            Dim v As Object = getVarFromRow(i)
+            Dim v As Variabile = getVarFromRow(i)
             If v IsNot Nothing Then
-                Dim variabile As Variabile = DirectCast(v, Variabile)
-                eliminaVariabile(variabile)
+                eliminaVariabile(v)
             End If
             i += 1
         Next
@@ -191,12 +190,12 @@ Public Class DatabaseControl
             ' A connection node shows a device only when it has exactly one. Otherwise the grid is
             ' left with just the header.
             If TypeOf Node Is Finestre.NodoConnessione Then
-                Dim cnx As Connessione = DirectCast(DirectCast(Node, Finestre.NodoConnessione).Connessione, Connessione)
+                Dim cnx As Connessione = DirectCast(Node, Finestre.NodoConnessione).Connessione
                 If cnx.Dispositivi.Count = 1 Then
                     disp = cnx.Dispositivi(0)
                 End If
             Else
-                disp = DirectCast(DirectCast(Node, Finestre.NodoDispositivo).Dispositivo, Dispositivo)
+                disp = DirectCast(Node, Finestre.NodoDispositivo).Dispositivo
             End If
         End If
         mDispositivoSelezionato = disp
@@ -381,11 +380,11 @@ Public Class DatabaseControl
     Private Sub grd_DragDrop(sender As Object, e As DragEventArgs) Handles grd.DragDrop
         ' Only the internal drag carries a string. Any other data is passed on through OnDragDrop
         ' so the hosting code can handle it.
-        Dim obj As Object = e.Data.GetData(GetType(System.String))
+        Dim dragData As Object = e.Data.GetData(GetType(System.String))
         ' mMouseRow is set here, and dragDropVar, GetVar and EliminaVariabili count from it.
         mMouseRow = grd.MouseRow
 
-        If obj Is Nothing Then
+        If dragData Is Nothing Then
             OnDragDrop(e)
         Else
             dragDropVar()
@@ -476,9 +475,8 @@ Public Class DatabaseControl
     Private Sub ctl_Load(sender As Object, e As EventArgs) Handles Me.Load
         If DesignMode Then Return
 
-        ' fix General:
-        Dim default_height As Integer = CInt(grd.Rows(0).HeightDisplay * 1.2)
-        grd.Rows(0).HeightDisplay = default_height
+        ' The header row is made 20% taller.
+        grd.Rows(0).HeightDisplay = CInt(grd.Rows(0).HeightDisplay * 1.2)
 
         rendering()
     End Sub
@@ -486,13 +484,12 @@ Public Class DatabaseControl
     Private Sub rendering()
         ' This requires ToolStripManager.Renderer to be an Office2007Renderer, because CType
         ' throws otherwise.
-        Dim clr As Color = CType(ToolStripManager.Renderer, Controlli.Renderer.Office2007Renderer).Toolstrip.BackgroundTop
+        Dim backC As Color = CType(ToolStripManager.Renderer, Controlli.Renderer.Office2007Renderer).Toolstrip.BackgroundTop
 
 
-        Dim clr2 As Color = Controlli.Drawing.Colors.DarkColor(clr, 15)
-        Dim clr3 As Color = Controlli.Drawing.Colors.DarkColor(clr, 30)
+        Dim splitterC As Color = Controlli.Drawing.Colors.DarkColor(backC, 30)
 
-        VSplitter.BackColor = clr3
+        VSplitter.BackColor = splitterC
     End Sub
 End Class
 End Namespace

@@ -1316,7 +1316,6 @@ Partial Public Class frmDatabaseMain
         ' when the owner is not using the default Control colour.
         If Not Owner.BackColor = SystemColors.Control Then
             Dim c As Color = Owner.BackColor
-            Landador.Controlli.Drawing.Colors.DarkColor(c, 15)
             Dim cd As Color = Landador.Controlli.Drawing.Colors.DarkColor(c, 30)
 
             'colore di conpleteamento dei .btn
