@@ -259,14 +259,14 @@ Namespace Database.Driver
 			' "Temp999" gives "Temp1000" because the "000" format only sets a minimum width.
 			If match.Success And match.Length < 6 Then
 				'il blocco finisce con un numero
-				Dim name1 As String = name.Substring(0, name.Length - match.Length)
+				Dim base As String = name.Substring(0, name.Length - match.Length)
 				Dim index As Integer = CInt(match.Value) + 1
 				Dim format As String = New String("0"c, match.Length)
-				Dim sts As String
+				Dim candidate As String
 				While True
-					sts = name1 + index.ToString(format)
-					If Me.IsPresent(sts) = False Then
-						Return sts
+					candidate = base + index.ToString(format)
+					If Me.IsPresent(candidate) = False Then
+						Return candidate
 					End If
 					index += 1
 				End While
@@ -274,9 +274,9 @@ Namespace Database.Driver
 			'il blocco non finisce con un numero
 				Dim index As Integer = 1
 				While True
-					Dim name1 As String = name + "_" + CStr(index)
-					If Me.IsPresent(name1) = False Then
-						Return name1
+					Dim candidate As String = name + "_" + CStr(index)
+					If Me.IsPresent(candidate) = False Then
+						Return candidate
 					End If
 					index += 1
 				End While
