@@ -64,7 +64,7 @@ Namespace Database.Driver
                 Case TipoComparazione.Lunghezza
             End Select
             If mAscendente Then Return ris
-            Return 0 - ris
+            Return -ris
         End Function
 
     End Class
@@ -107,8 +107,7 @@ Namespace Database.Driver
             serializer = New XmlSerializer(Me.GetType())
             serializer.Serialize(stream, Me)
             stream.Position = 0
-            Dim o As Object = serializer.Deserialize(stream)
-            Return o
+            Return serializer.Deserialize(stream)
         End Function
 
         Public Event VarChanged(sender As Object, e As EventArgs)
@@ -285,7 +284,7 @@ Namespace Database.Driver
                 Case DatabaseDataType.INT16
                     mValue = CType(0, Int16)
                 Case DatabaseDataType.INT32
-                    mValue = CType(0, Int32)
+                    mValue = 0
                 Case DatabaseDataType.INT64
                     mValue = CType(0, Int64)
                 Case DatabaseDataType.SINGLE
@@ -345,9 +344,7 @@ Namespace Database.Driver
         ''' </summary>
         Public Shadows Sub RemoveAt(ByVal i As Integer)
             If i < 0 OrElse i >= Count Then Return
-            Dim elemento As Variabile
-            elemento = Item(i)
-            Me.Remove(elemento)
+            Me.Remove(Item(i))
         End Sub
 
         ''' <summary>
