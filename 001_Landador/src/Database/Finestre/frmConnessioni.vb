@@ -282,12 +282,12 @@ Public Class frmConnessioni
 	End Sub
 
 	Private Sub eventiValidating(sender As System.Object, e As System.EventArgs) Handles txtNome.TextChanged
-		Dim lCombo As RegExTextBox2 = TryCast(sender, RegExTextBox2)
-		If lCombo IsNot Nothing Then
-			If lCombo.IsValid Then
-				mEP.SetError(lCombo, String.Empty)
+		Dim lTextBox As RegExTextBox2 = TryCast(sender, RegExTextBox2)
+		If lTextBox IsNot Nothing Then
+			If lTextBox.IsValid Then
+				mEP.SetError(lTextBox, String.Empty)
 			Else
-				mEP.SetError(lCombo, lCombo.GetErrorMessage)
+				mEP.SetError(lTextBox, lTextBox.GetErrorMessage)
 			End If
 		End If
 		modifica(True)
