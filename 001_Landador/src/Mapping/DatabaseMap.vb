@@ -73,8 +73,7 @@ Namespace Mapping
         Public Overrides Function GetQuality() As Quality
 
             If mItem IsNot Nothing Then
-                Dim myStatus As Landador.Database.Driver.StatoEnum = mItem.Status
-                Select Case myStatus
+                Select Case mItem.Status
                     Case StatoEnum.Connesso
                         Return Quality.Good
                     Case Else
@@ -101,8 +100,7 @@ Namespace Mapping
         Private Sub updateVarMap()
             If mItem.Status = StatoEnum.Connesso Then
                 If Not MappedVar Is Nothing Then
-                    Dim mapValue As New Object
-                    mapValue = mItem.Value
+                    Dim mapValue As Object = mItem.Value
                     If Not mapValue Is Nothing AndAlso mapValue.ToString <> MappedVar.GetValueToString Then
                         MappedVar.Write(mapValue)
                     End If

@@ -161,7 +161,7 @@ Public Class DatabaseProject
 
     Public Function GetTriggerVariable(ByVal varString As String) As Variabile
         'ottiene una variabile dalla sua descrizione "Conn.Dsp.VarId"
-        Dim Sp() As String = varString.Split(CChar("."))
+        Dim Sp() As String = varString.Split("."c)
         ' A name containing a dot splits into more than three parts, so it is never found.
         If Sp.Length <> 3 Then Return Nothing
         Dim c As Connessione = GetConnessione(Sp(0))
