@@ -406,7 +406,7 @@ Public Class DatabaseControl
 
 
         For Each row As Row In grd.Rows.Selected
-            Dim variabile As Variabile = DirectCast(CType(row, RowCol).UserData, Variabile)
+            Dim variabile As Variabile = DirectCast(row.UserData, Variabile)
             vars.Add(variabile)
             Dim map As Mapping.Mapping = Nothing
             If mDictionaryVars.TryGetValue(variabile, map) Then mappatura.Add(variabile, map)
@@ -444,9 +444,8 @@ Public Class DatabaseControl
     Private Sub cmsElimina_Click(sender As System.Object, e As System.EventArgs) Handles cmsElimina.Click
 
         For Each row As Row In grd.Rows.Selected
-            If DirectCast(row, RowCol).UserData IsNot Nothing Then
-                Dim var As Variabile = DirectCast(DirectCast(row, RowCol).UserData, Variabile)
-                eliminaVariabile(var)
+            If row.UserData IsNot Nothing Then
+                eliminaVariabile(DirectCast(row.UserData, Variabile))
             End If
         Next
 
