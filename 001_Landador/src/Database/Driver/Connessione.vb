@@ -726,7 +726,6 @@ Namespace Database.Driver
       ' itself.
       Dim skipVar As Integer = 1
 
-      Dim type As Landador.Data.DatabaseDataType
       Dim datatype As String
       If dispositivo.BidirectionalUpdate Then
         datatype = mDataLayer.GetSqlDatatype(Landador.Data.DatabaseDataType.INT32, 0)
@@ -749,8 +748,7 @@ Namespace Database.Driver
       Dim values As String = String.Empty
       For i As Integer = skipVar To dispositivo.Variabili.Count - 1
         Dim var As Variabile = dispositivo.Variabili(i)
-        type = CType(var.TipoDati, Landador.Data.DatabaseDataType)
-        datatype = mDataLayer.GetSqlDatatype(type, var.Length)
+        datatype = mDataLayer.GetSqlDatatype(CType(var.TipoDati, Landador.Data.DatabaseDataType), var.Length)
         If i = 0 Then
           values &= ", [{0}] {1} NULL".FormatWith(var.Name, datatype)
         Else
