@@ -27,7 +27,7 @@ Namespace Database.Driver
 		Private WithEvents mUpdateTimer As New System.Timers.Timer
 		Private WithEvents mSyncTimer As New Controlli.SyncTimer
 		Private mBidirectionalUpdate As Boolean
-		Private mBidirectionalUpdateInterval As Controlli.SyncTimer.Intervals = Controlli.SyncTimer.Intervals.SEC_1
+		Private mBidirectionalUpdateInterval As Controlli.SyncTimer.Intervals = Controlli.SyncTimer.Intervals.i1sec
 		Private mFallingEdge As Boolean
 		Private mOnChange As Boolean
 
