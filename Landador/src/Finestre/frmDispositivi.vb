@@ -320,13 +320,13 @@ Friend Class frmDispositivi
 
     Private Sub performScroll(ByVal type As NavigationBar.PerformScrollType)
         Select Case type
-            Case NavigationBar.PerformScrollType.first
+            Case NavigationBar.PerformScrollType.First
                 doScroll(0)
             Case NavigationBar.PerformScrollType.Next
                 doScroll(elementIndex + 1)
             Case NavigationBar.PerformScrollType.Previous
                 doScroll(elementIndex - 1)
-            Case NavigationBar.PerformScrollType.last
+            Case NavigationBar.PerformScrollType.Last
                 doScroll(elementsCount - 1)
         End Select
     End Sub
