@@ -101,7 +101,6 @@ Friend Class frmVariabili : Inherits Form
                 mDispositivo.Variabili.Add(mVariabile)
                 mNuova = False
             Else
-                Dim oldVarName As String = mVariabile.Name
                 ' The old entry is replaced at the same index, which keeps the list order and the
                 ' grid position unchanged.
                 Dim idx As Integer = mDispositivo.Variabili.IndexOf(mVariabile)
