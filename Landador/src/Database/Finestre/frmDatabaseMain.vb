@@ -491,8 +491,7 @@ Partial Public Class frmDatabaseMain
         'inserisce gli oggetto selezionati in appunti
         mAppunti.Clear()
         ' The clipboard is emptied even when nothing is selected, which leaves Paste disabled.
-        Dim c As SelectedControl = getSelectedControl()
-        Select Case c
+        Select Case getSelectedControl()
 
             Case SelectedControl.TV_Connection
                 Dim n As NodoConnessione = CType(TV.SelectedNode, NodoConnessione)
@@ -572,14 +571,14 @@ Partial Public Class frmDatabaseMain
                 'impossibile incollare se selezionato il root
                 Dim v As Variabile = Nothing
                 Dim d As Dispositivo
-                Dim temp As Object
+                Dim appunto As Object
                 ' Variables can only go under a device node. On a connection node this returns
                 ' without rebuilding grids or marking the project modified.
                 If IsNodoConnessione(TV.SelectedNode) Then Return
                 d = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
 
-                For Each temp In mAppunti
-                    v = CType(temp, Variabile).DeepClone  'clona le variabili (ha senso?!)
+                For Each appunto In mAppunti
+                    v = CType(appunto, Variabile).DeepClone  'clona le variabili (ha senso?!)
                     ' Each name is made unique against the variables already added, including ones
                     ' pasted earlier in this loop.
                     v.Name = d.GetUniqueVarName(v.Name)
@@ -1095,10 +1094,9 @@ Partial Public Class frmDatabaseMain
     Private Sub grdVariabili_GetUnboundValue(ByVal sender As Object, _
                                         ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) _
                                         Handles grdVariabili.GetUnboundValue
-        Dim g As C1.Win.C1FlexGrid.C1FlexGrid = grdVariabili
         ' Fixed rows have no bound variable.
-        If e.Row < g.Rows.Fixed Then Exit Sub
-        Dim v As Variabile = CType(g.Rows(e.Row).DataSource, Variabile)
+        If e.Row < grdVariabili.Rows.Fixed Then Exit Sub
+        Dim v As Variabile = CType(grdVariabili.Rows(e.Row).DataSource, Variabile)
         If e.Col = grdVariabiliCols.Dispositivo Then
             If v.Dispositivo Is Nothing Then
                 ' Shown for a variable that has no device.
@@ -1315,14 +1313,14 @@ Partial Public Class frmDatabaseMain
         ' Dereferences Owner, so the form must be shown with an owner. The theme is changed only
         ' when the owner is not using the default Control colour.
         If Not Owner.BackColor = SystemColors.Control Then
-            Dim c As Color = Owner.BackColor
-            Dim cd As Color = Landador.Controlli.Drawing.Colors.DarkColor(c, 30)
+            Dim coloreOwner As Color = Owner.BackColor
+            Dim coloreScuro As Color = Landador.Controlli.Drawing.Colors.DarkColor(coloreOwner, 30)
 
             'colore di conpleteamento dei .btn
-            Splitter.BackColor = cd
-            Me.BackColor = c
-            mnuStrip.BackColor = c
-            TabControl.BackColor = c
+            Splitter.BackColor = coloreScuro
+            Me.BackColor = coloreOwner
+            mnuStrip.BackColor = coloreOwner
+            TabControl.BackColor = coloreOwner
             Dim s As C1.Win.C1FlexGrid.CellStyleCollection
 
             s = grdConnessioni.Styles
@@ -1382,12 +1380,12 @@ Partial Public Class frmDatabaseMain
 
         'CONFIGURAZIONE Tipi supportati
         Dim data As New Hashtable               'im memory staic data
-        Dim c As Risorse.Configuration = modMain.Config
+        Dim configDatabase As Risorse.Configuration = modMain.Config
         Dim i As Integer
 
-        For i = 0 To c.TipoConnessione.Count - 1
+        For i = 0 To configDatabase.TipoConnessione.Count - 1
             ' Hashtable.Add throws on a duplicate ID, so IDs in the configuration must be unique.
-            data.Add(CType(c.TipoConnessione.Item(i).ID, DatabaseTypes), c.TipoConnessione.Item(i).Nome)
+            data.Add(CType(configDatabase.TipoConnessione.Item(i).ID, DatabaseTypes), configDatabase.TipoConnessione.Item(i).Nome)
         Next
 
         With grdConnessioni
