@@ -161,13 +161,13 @@ Public Class DatabaseProject
 
     Public Function GetTriggerVariable(ByVal varString As String) As Variabile
         'ottiene una variabile dalla sua descrizione "Conn.Dsp.VarId"
-        Dim Sp() As String = varString.Split("."c)
+        Dim parti() As String = varString.Split("."c)
         ' A name containing a dot splits into more than three parts, so it is never found.
-        If Sp.Length <> 3 Then Return Nothing
-        Dim c As Connessione = GetConnessione(Sp(0))
-        If (c IsNot Nothing) Then
-            Dim d As Dispositivo = c.GetDispositivo(Sp(1))
-            If (d IsNot Nothing) Then Return d.GetVariabile(Sp(2))
+        If parti.Length <> 3 Then Return Nothing
+        Dim conn As Connessione = GetConnessione(parti(0))
+        If (conn IsNot Nothing) Then
+            Dim disp As Dispositivo = conn.GetDispositivo(parti(1))
+            If (disp IsNot Nothing) Then Return disp.GetVariabile(parti(2))
         End If
         Return Nothing
     End Function
