@@ -227,7 +227,7 @@ Public Class DatabaseControl
 
             Dim style As CellStyle = grd.Styles("Var")
             Dim map As Mapping.Mapping
-            Dim drep As String
+            Dim testoMappa As String
             ' Listeners get a reset first and then one non-interactive (False) notice for each
             ' mapped variable.
             mMapResetSelection?.Invoke()
@@ -237,19 +237,19 @@ Public Class DatabaseControl
 
                 If mDictionaryVars.ContainsKey(v) Then
                     map = mDictionaryVars(v)
-                    drep = map.Map1.ParametersToString
+                    testoMappa = map.Map1.ParametersToString
                     mMapSelected?.Invoke(map.Map1, False)
                 Else
-                    drep = String.Empty
+                    testoMappa = String.Empty
                 End If
 
                 Dim row As Integer = i + 1
                 With grd
-                    .SetData(row, grdCols.Variabile, drep)
+                    .SetData(row, grdCols.Variabile, testoMappa)
                     .Rows(row).UserData = v
                     ' Only mapped cells get the "Var" style, so the highlight marks mapped
                     ' variables.
-                    If drep.IsNotEmptyOrWhiteSpace Then
+                    If testoMappa.IsNotEmptyOrWhiteSpace Then
                         Dim rg As CellRange = .GetCellRange(row, grdCols.Variabile)
                         rg.Style = style
                     End If
@@ -269,9 +269,7 @@ Public Class DatabaseControl
 
         Dim v = getVarFromRow(grd.Row)
         If v IsNot Nothing AndAlso mDictionaryVars.ContainsKey(v) Then
-            Dim m = mDictionaryVars(v)
-
-            mMapSelected.Invoke(m.Map1, True)
+            mMapSelected.Invoke(mDictionaryVars(v).Map1, True)
         Else
             mMapSelected.Invoke(Nothing, True)
         End If
