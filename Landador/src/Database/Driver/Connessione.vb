@@ -520,8 +520,7 @@ Namespace Database.Driver
           dispositivo.Variabili.GetFromName(Variabile.TimestampName).Value = timestamp
           ' This gives the current culture's "G" form plus milliseconds, for example
           ' "...14:03:07.250".
-          Dim str As String = timestamp.ToString("G") & "." & timestamp.ToString("fff")
-          Logger.WriteTrace(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.InseritoCampione.FormatWith(str)), True)
+          Logger.WriteTrace(testoLog(dispositivo, Global.Landador.Risorse.TestiDatabase.InseritoCampione.FormatWith(timestamp.ToString("G") & "." & timestamp.ToString("fff"))), True)
         End If
       Catch ex As Exception
         Status = StatoEnum.Errore
