@@ -731,7 +731,7 @@ Namespace Database.Driver
         If mTipoConnessione = DatabaseTypes.TextFile Then
           sqlCreate = "CREATE TABLE [{0}] ([ID] <TIPO> NOT NULL{1})"
         Else
-          ' Text files get the ID column without a primary key constraint.
+          ' Other databases also get a primary key constraint on ID.
           sqlCreate = "CREATE TABLE [{0}] ([ID] <TIPO> NOT NULL{1}, CONSTRAINT [{0}_ID_KEY] PRIMARY KEY ([ID]))"
         End If
       Else
@@ -778,8 +778,7 @@ Namespace Database.Driver
     End Sub
 
     Public Function TableExist(ByVal name As String) As Boolean
-      Dim tables As List(Of String) = getTablesUpper()
-      For Each table As String In tables
+      For Each table As String In getTablesUpper()
         If table = name Then Return True
       Next
       Return False
