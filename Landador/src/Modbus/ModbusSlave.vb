@@ -161,11 +161,11 @@ Namespace Modbus
 
             Select Case fc
                 Case Driver.FunctionCode.ReadCoilStatus, Driver.FunctionCode.ReadInputStatus, Driver.FunctionCode.ReadHoldingRegisters, Driver.FunctionCode.ReadInputRegisters
-                    If quantita < 1 OrElse quantita > If(fc <= 2, 2000, 125) Then Return eccezione(fc, ILLEGAL_DATA_VALUE)
+                    If quantita < 1 OrElse quantita > If(fc <= Driver.FunctionCode.ReadInputStatus, 2000, 125) Then Return eccezione(fc, ILLEGAL_DATA_VALUE)
                     Dim area = trovaArea(tipo, indirizzo, quantita)
                     If area Is Nothing Then Return eccezione(fc, ILLEGAL_DATA_ADDRESS)
                     valori = area.Leggi(indirizzo + 1 - area.StartAddress, quantita)
-                    Dim dati = If(fc <= 2, impaccaBit(valori), impaccaRegistri(valori))
+                    Dim dati = If(fc <= Driver.FunctionCode.ReadInputStatus, impaccaBit(valori), impaccaRegistri(valori))
                     Dim risposta(dati.Length + 1) As Byte
                     risposta(0) = fc
                     risposta(1) = CByte(dati.Length)
@@ -177,14 +177,14 @@ Namespace Modbus
                 Case Driver.FunctionCode.PresetSingleRegister
                     valori = {CUShort(quantita)}
                 Case Else
-                    Dim maxQuantita = If(fc = 15, 1968, 123)
-                    Dim byteAttesi = If(fc = 15, (quantita + 7) \ 8, quantita * 2)
+                    Dim maxQuantita = If(fc = Driver.FunctionCode.ForceMultipleCoils, 1968, 123)
+                    Dim byteAttesi = If(fc = Driver.FunctionCode.ForceMultipleCoils, (quantita + 7) \ 8, quantita * 2)
                     If quantita < 1 OrElse quantita > maxQuantita OrElse pdu.Length < 6 OrElse pdu(5) <> byteAttesi OrElse pdu.Length < 6 + byteAttesi Then
                         Return eccezione(fc, ILLEGAL_DATA_VALUE)
                     End If
                     ReDim valori(quantita - 1)
                     For i As Integer = 0 To quantita - 1
-                        If fc = 15 Then
+                        If fc = Driver.FunctionCode.ForceMultipleCoils Then
                             valori(i) = CUShort((pdu(6 + i \ 8) >> (i Mod 8)) And 1)
                         Else
                             valori(i) = CUShort(pdu(6 + 2 * i) * 256 + pdu(7 + 2 * i))
