@@ -1958,17 +1958,17 @@ Namespace Driver
 			' "_2" and so on.
 			If m.Success And m.Length < 6 Then
 				
-				Dim s As String = name.Substring(0, name.Length - m.Length)
-				Dim f As Integer = CInt(m.Value) + 1
-				Dim fs As String = New String("0"c, m.Length)
+				Dim nomeSenzaSuffisso As String = name.Substring(0, name.Length - m.Length)
+				Dim valore As Integer = CInt(m.Value) + 1
+				Dim formato As String = New String("0"c, m.Length)
 				
 				While True
 					
-					If Not IsPresent(s & f.ToString(fs)) Then
-						Return s & f.ToString(fs)
+					If Not IsPresent(nomeSenzaSuffisso & valore.ToString(formato)) Then
+						Return nomeSenzaSuffisso & valore.ToString(formato)
 					End If
 					
-					f += 1
+					valore += 1
 					
 				End While
 				
@@ -2069,7 +2069,7 @@ Namespace Driver
 						ret = 0
 					End Try
 					' Values outside None..Upload become None.
-					If ret < 0 OrElse ret > 2 Then ret = 0
+					If ret < FileCommand.None OrElse ret > FileCommand.Upload Then ret = FileCommand.None
 					var.Value = ret
 					newVal = ret
 				End If
@@ -2129,7 +2129,7 @@ Namespace Driver
 			ElseIf DataLinkRTU.IsCrcOK(bytes) Then
 
 				' 11/06/2008 completamento controllo funzioni
-				If bytes(1) = 3 OrElse bytes(1) = 4 Then
+				If bytes(1) = FunctionCode.ReadHoldingRegisters OrElse bytes(1) = FunctionCode.ReadInputRegisters Then
 					If bytes.Length = bytes(2) + 5 Then ' pacchetto valido
 						Return -2
 					Else
@@ -2220,7 +2220,7 @@ Namespace Driver
 					' inizializzazione bytes nei sotto array
 					mFileBytesArray.Clear()
 					Dim fileBytes As Byte() = CType(mVariableFileBytes.Value, Byte())
-					Dim s As Integer = 0
+					Dim offset As Integer = 0
 					Dim subArray As Byte()
 					Dim lenAr As Integer = 0
 					For i As Integer = 0 To mRecordsLength.Count - 1
@@ -2235,9 +2235,9 @@ Namespace Driver
 					End If
 					For i As Integer = 0 To mRecordsNumber.Count - 1
 						subArray = New Byte(mRecordsLength(i) * 2 - 1) {}
-						Array.Copy(fileBytes, s, subArray, 0, subArray.Length)
+						Array.Copy(fileBytes, offset, subArray, 0, subArray.Length)
 						mFileBytesArray.Add(subArray)
-						s += subArray.Length
+						offset += subArray.Length
 					Next
 					writeTrace("Start Upload File n. " & mFileNumber)
 					
