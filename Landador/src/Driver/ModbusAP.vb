@@ -237,7 +237,7 @@ Namespace Driver
 
 #Region "Scrittura"
         Public Sub RegisterWriteRequest(ByVal slaveAddress As Byte, ByVal startAddress As UInt16, ByVal numberOfPoint As UInt16, ByVal bytesToWrite As Byte(), Optional ByVal isPresetSingle As Boolean = False)
-            Dim value As Byte()
+            Dim frame As Byte()
             mSlaveAddress = slaveAddress
             mArea = ProtocolArea.OutputRegister
             mStartAddress = startAddress
@@ -246,12 +246,12 @@ Namespace Driver
             ' The single-register form is used only when the caller asks for it and the count is
             ' 1; otherwise even one register goes as a multiple write.
             If (numberOfPoint = 1 AndAlso isPresetSingle) Then
-                value = getPresetSingleRegisterCommand(bytesToWrite)
+                frame = getPresetSingleRegisterCommand(bytesToWrite)
             Else
-                value = getPresetMultipleRegistersCommand(bytesToWrite)
+                frame = getPresetMultipleRegistersCommand(bytesToWrite)
             End If
 
-            mDataLink.SendAndReceive(value)
+            mDataLink.SendAndReceive(frame)
         End Sub
 
         Private Function getPresetMultipleRegistersCommand(ByVal bytesToWrite() As Byte) As Byte()
@@ -290,18 +290,18 @@ Namespace Driver
         End Function
 
         Public Sub CoilWriteRequest(ByVal slaveAddress As Byte, ByVal startAddress As UInt16, ByVal numberOfPoint As UInt16, ByVal values() As Boolean, Optional ByVal isForceSingle As Boolean = False)
-            Dim value As Byte()
+            Dim frame As Byte()
             mSlaveAddress = slaveAddress
             mArea = ProtocolArea.OutputCoil
             mStartAddress = startAddress
             mNumberOfPoint = numberOfPoint
 
             If (numberOfPoint = 1 AndAlso isForceSingle) Then
-                value = getForceSingleCoilCommand(values(0))
+                frame = getForceSingleCoilCommand(values(0))
             Else
-                value = getForceMultipleCoilsCommand(values)
+                frame = getForceMultipleCoilsCommand(values)
             End If
-            mDataLink.SendAndReceive(value)
+            mDataLink.SendAndReceive(frame)
         End Sub
 
         Private Function getForceMultipleCoilsCommand(ByVal values As Boolean()) As Byte()
