@@ -66,8 +66,7 @@ Public Class VarInternal
     Public Event Updated As IVariable.UpdatedEventHandler Implements IVariable.Updated
 
     Friend Sub OnUpdated()
-        Dim args As EventArgs = EventArgs.Empty
-        RaiseEvent Updated(Me, args)
+        RaiseEvent Updated(Me, EventArgs.Empty)
     End Sub
 
 #End Region

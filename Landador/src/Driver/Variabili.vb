@@ -37,8 +37,7 @@ Public Class Variabili
 
     Public Overloads Sub RemoveAt(i As Integer)
         If (i >= 0) AndAlso i < Count Then
-            Dim v As Variabile = Me(i)
-            Remove(v)
+            Remove(Me(i))
         End If
     End Sub
 
