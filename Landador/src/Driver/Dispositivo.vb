@@ -652,9 +652,9 @@ Namespace Driver
                     Dim valore As Integer = CInt(result.Value) + 1
                     ' A format of zeros with the suffix's length keeps its leading zeros, so "07"
                     ' becomes "08".
-                    Dim str As String = New String("0"c, result.Length)
+                    Dim formato As String = New String("0"c, result.Length)
                     Do
-                        nomeConSuffisso = nomeSenzaSuffisso & valore.ToString(str)
+                        nomeConSuffisso = nomeSenzaSuffisso & valore.ToString(formato)
                         If Not IsPresent(nomeConSuffisso) Then Return nomeConSuffisso
                         valore += 1
                     Loop

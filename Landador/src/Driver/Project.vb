@@ -166,12 +166,12 @@ Public Class Project
         ' variable make Add throw.
         mMBSlaveDictionaryVars.Clear()
         For Each mapp As Mapping.Mapping In mMBSlaveMappings
-            Dim reltVar = getVar(mapp.ParametersMap1)
-            If reltVar Is Nothing Then
+            Dim driverVar = getVar(mapp.ParametersMap1)
+            If driverVar Is Nothing Then
                 lstmappingerrate.Add(mapp)
                 Continue For
             End If
-            mapp.Map1 = New Mapping.ModbusMap(reltVar)
+            mapp.Map1 = New Mapping.ModbusMap(driverVar)
 
             Dim mbSlaveVar = getModbusSlaveVar(mapp.ParametersMap2)
             If mbSlaveVar Is Nothing Then
@@ -216,12 +216,12 @@ Public Class Project
         ' again.
         DatabaseProject.DictionaryVars.Clear()
         For Each mapp As Mapping.Mapping In mDatabaseMappings
-            Dim reltVar = getVar(mapp.ParametersMap1)
-            If reltVar Is Nothing Then
+            Dim driverVar = getVar(mapp.ParametersMap1)
+            If driverVar Is Nothing Then
                 lstmappingerrate.Add(mapp)
                 Continue For
             End If
-            mapp.Map1 = New Mapping.ModbusMap(reltVar)
+            mapp.Map1 = New Mapping.ModbusMap(driverVar)
             Dim dbVar = getDatabaseVar(mapp.ParametersMap2)
             If dbVar Is Nothing Then
                 lstmappingerrate.Add(mapp)
