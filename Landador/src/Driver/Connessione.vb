@@ -1372,12 +1372,12 @@ Namespace Driver
 		
 		Private Sub getVarValue(ByVal lBytesValori As Byte(), ByVal variabili As List(Of Variabile), ByVal numElem As Integer)
 			
-			Dim i, j, ilValori, jj, currOffset As Integer
+			Dim i, j, indirizzoIniziale, jj, currOffset As Integer
 			
 			If variabili(0).IsBeginCommand Then
-				ilValori = variabili(0).Command.Indirizzo
+				indirizzoIniziale = variabili(0).Command.Indirizzo
 			Else
-				ilValori = variabili(0).Indirizzo
+				indirizzoIniziale = variabili(0).Indirizzo
 			End If
 			
 			Select Case variabili(0).Tipo
@@ -1398,7 +1398,7 @@ Namespace Driver
 								' ByteOffset, the value starts one byte later and is two bytes
 								' shorter. For NumeroElementi 2, that means 2 bytes copied from
 								' offset + 1 instead of 4.
-								currOffset = (variabili(j).Indirizzo - ilValori) * 2 'offset in bytes from data start
+								currOffset = (variabili(j).Indirizzo - indirizzoIniziale) * 2 'offset in bytes from data start
 								Dim lArray As Byte() 'bytes array with var value
 								If variabili(j).TipoDati = ProtocolDataType.TYPE_STRING Then
 									lArray = New Byte(lArrayALunghezza - 1) {}
@@ -1591,7 +1591,7 @@ Namespace Driver
 							If variabili(i).IsActive Then
 								
 								' 2011-08-23 verificare errore vecchio mnr
-								currOffset = (variabili(i).Indirizzo - ilValori)
+								currOffset = (variabili(i).Indirizzo - indirizzoIniziale)
 								jj = currOffset Mod 8
 								currOffset = currOffset \ 8
 								
