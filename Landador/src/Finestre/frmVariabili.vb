@@ -378,7 +378,7 @@ Friend Class frmVariabili
             cmbBit.SelectedIndex = -1
 
             'Stringa
-            If mTipoDato.IDTipoDati = 12 Then
+            If mTipoDato.IDTipoDati = ProtocolDataType.TYPE_STRING Then
                 lblByteOffset.Visible = True
                 lblByteOffset.Text = Risorse.TestiCommon.Lunghezza
                 txtLength.Visible = True
@@ -661,8 +661,7 @@ Friend Class frmVariabili
             End If
 
         Else
-            Dim lunghezzaVariabile As Integer = v.NumeroElementi()
-            v.Indirizzo += lunghezzaVariabile
+            v.Indirizzo += v.NumeroElementi()
 
         End If
 
