@@ -104,16 +104,16 @@ Namespace Finestre
         Private Sub updateTV()
             TV.BeginUpdate()
             TV.Nodes.Clear()
-            Dim n As TreeNode, c As TreeNode
+            Dim nodoConn As TreeNode, nodoDisp As TreeNode
             For Each objConnessione As Driver.Connessione In mLandadorApplication.Progetto.Connessioni
-                n = New NodoConnessione(objConnessione)
-                TV.Nodes.Add(n)
+                nodoConn = New NodoConnessione(objConnessione)
+                TV.Nodes.Add(nodoConn)
                 For Each d As Driver.Dispositivo In objConnessione.Dispositivi
-                    c = New NodoDispositivo(d)
+                    nodoDisp = New NodoDispositivo(d)
                     ' This sets the back-reference that dispPropertyFromRow uses to find a
                     ' device's connection node. It is refreshed on every rebuild.
                     d.Connessione = objConnessione
-                    n.Nodes.Add(c)
+                    nodoConn.Nodes.Add(nodoDisp)
                 Next
 
             Next
@@ -186,7 +186,7 @@ Namespace Finestre
             ' afterwards.
             Dim lRow As Integer = grdVariabili.Row
             Dim dRun As Boolean = mLandadorApplication.DriverAvviato
-            Dim o As Driver.Dispositivo, c As Driver.Connessione
+            Dim disp As Driver.Dispositivo, conn As Driver.Connessione
             Try
 
                 bsConnessione.ResetBindings(False)
@@ -250,38 +250,38 @@ Namespace Finestre
                 End With
 
                 If IsNodoDispositivo(TV.SelectedNode) Then
-                    c = CType(TV.SelectedNode.Parent, NodoConnessione).Connessione
-                    o = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
+                    conn = CType(TV.SelectedNode.Parent, NodoConnessione).Connessione
+                    disp = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
                     ' The device column is needed only in connection view, where rows from several
                     ' devices are mixed. GetUnboundValue fills it only while it is visible.
                     grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = False
 
-                    If bsDispositivo.DataSource Is c.Dispositivi Then bsDispositivo.DataSource = Nothing
-                    bsDispositivo.DataSource = c.Dispositivi
+                    If bsDispositivo.DataSource Is conn.Dispositivi Then bsDispositivo.DataSource = Nothing
+                    bsDispositivo.DataSource = conn.Dispositivi
 
                     With grdVariabili
-                        If bsVariabile.DataSource Is o.Variabili Then bsVariabile.DataSource = Nothing
-                        bsVariabile.DataSource = o.Variabili
+                        If bsVariabile.DataSource Is disp.Variabili Then bsVariabile.DataSource = Nothing
+                        bsVariabile.DataSource = disp.Variabili
                     End With
 
-                    If bsCommand.DataSource Is o.Commands Then bsCommand.DataSource = Nothing
-                    bsCommand.DataSource = o.Commands
+                    If bsCommand.DataSource Is disp.Commands Then bsCommand.DataSource = Nothing
+                    bsCommand.DataSource = disp.Commands
 
                 ElseIf IsNodoConnessione(TV.SelectedNode) Then
                     grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = True
                     bsCommand.DataSource = Nothing
                     bsVariabile.DataSource = Nothing
 
-                    c = CType(TV.SelectedNode, NodoConnessione).Connessione
-                    If bsDispositivo.DataSource Is c.Dispositivi Then bsDispositivo.DataSource = Nothing
-                    bsDispositivo.DataSource = c.Dispositivi
+                    conn = CType(TV.SelectedNode, NodoConnessione).Connessione
+                    If bsDispositivo.DataSource Is conn.Dispositivi Then bsDispositivo.DataSource = Nothing
+                    bsDispositivo.DataSource = conn.Dispositivi
 
                     ' In connection view the grid shows one combined copy of every device's
                     ' variables. mVariabili is reused rather than replaced, so it must already
                     ' exist before the first AggiornaGrids call.
                     mVariabili.Clear()
-                    For Each o In c.Dispositivi
-                        mVariabili.AddRange(o.Variabili)
+                    For Each disp In conn.Dispositivi
+                        mVariabili.AddRange(disp.Variabili)
                     Next
                     bsVariabile.DataSource = mVariabili
 
