@@ -108,15 +108,15 @@ Friend Class frmCommands
                 .WriteOnFirstVar = Me.chkWriteOnFirstVar.Checked
 
                 .NomeVariabili.Clear()
-                Dim c As Integer, L As New List(Of Integer)
+                Dim c As Integer, indiciSelezionati As New List(Of Integer)
                 For c = 0 To lstVariabili.SelectedIndices.Count - 1
-                    L.Add(lstVariabili.SelectedIndices(c))
+                    indiciSelezionati.Add(lstVariabili.SelectedIndices(c))
                 Next
                 ' Names are stored in list order, not in the order they were clicked. Selecting
                 ' rows 3 and then 1 stores row 1 first.
-                L.Sort()
-                For c = 0 To L.Count - 1
-                    .NomeVariabili.Add(mVariabili(L(c)).Name)
+                indiciSelezionati.Sort()
+                For c = 0 To indiciSelezionati.Count - 1
+                    .NomeVariabili.Add(mVariabili(indiciSelezionati(c)).Name)
                 Next
             End With
         End If
