@@ -293,14 +293,14 @@ Friend Class frmDispositivi
         ' values.
         If mIsOK Then
             If e.KeyCode = Windows.Forms.Keys.PageDown Then
-                Dim newIndex As Integer = elementIndex
-                If newIndex < elementsCount - 1 Then
-                    doScroll(newIndex + 1)
+                Dim currentIndex As Integer = elementIndex
+                If currentIndex < elementsCount - 1 Then
+                    doScroll(currentIndex + 1)
                 End If
             ElseIf e.KeyCode = Windows.Forms.Keys.PageUp Then
-                Dim newIndex As Integer = elementIndex
-                If newIndex > 0 Then
-                    doScroll(newIndex - 1)
+                Dim currentIndex As Integer = elementIndex
+                If currentIndex > 0 Then
+                    doScroll(currentIndex - 1)
                 End If
             End If
         End If
