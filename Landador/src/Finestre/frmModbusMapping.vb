@@ -153,7 +153,7 @@ Friend Class frmModbusMapping
                     ' quindi se c'è spazio sul registro lo lo incremento
                     ' altrimenti passo al prossimo registro modbus
                     startBitIndex = 0
-                    startIndex = CType(startIndex + 1US, UShort)
+                    startIndex = startIndex + 1US
                     registroBitAperto = False
                 End If
             End If
@@ -175,7 +175,7 @@ Friend Class frmModbusMapping
                     ' of the following register.
                     If startBitIndex = 16 Then
                         startBitIndex = 0
-                        startIndex = CType(startIndex + 1US, UShort)
+                        startIndex = startIndex + 1US
                         registroBitAperto = False
                     Else
                         'se sono qui ho scritto una variabile boolean nell'indirizzo startindex
