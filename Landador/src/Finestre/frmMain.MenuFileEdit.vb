@@ -13,9 +13,6 @@ Namespace Finestre
         Inherits System.Windows.Forms.Form
         Implements ILandadorFormMain
 
-        ' Nome file configurazione corrente
-        ' Appunti
-
 #Region "Menu file -------------------------------------------------------------------------------"
 
         Private Sub msFileImporta_Click(sender As System.Object, e As System.EventArgs) Handles msFileImporta.Click

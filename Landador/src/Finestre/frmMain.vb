@@ -37,8 +37,6 @@ Partial Friend Class frmMain
     Private mWidth As Integer
     Private mHeight As Integer
 
-    'ultimo stato finestra: serve per capire se maximize a schermo intero
-
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
