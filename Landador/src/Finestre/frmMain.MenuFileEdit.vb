@@ -35,8 +35,7 @@ Namespace Finestre
                             TabControl.SelectTab(tpLog)
                             mLandadorApplication.Logger.WriteInfo(Resources.TestiCommon.ImportVarsInizio & dial.FileName, True)
 
-                            Dim s As String = FileUtils.ReadFromFile(dial.FileName)
-                            doImport(CType(TV.SelectedNode, NodoDispositivo).Dispositivo, s)
+                            doImport(CType(TV.SelectedNode, NodoDispositivo).Dispositivo, FileUtils.ReadFromFile(dial.FileName))
 
                             mLandadorApplication.Logger.WriteInfo(Resources.TestiCommon.ImportVarsFine & dial.FileName, True)
 
