@@ -903,7 +903,7 @@ Partial Public Class frmDatabaseMain
 
                 conn = CType(TV.SelectedNode.Parent, NodoConnessione).Connessione
                 disp = CType(TV.SelectedNode, NodoDispositivo).Dispositivo
-                'aggiorna visibilità colonna 0
+                'aggiorna visibilità colonna Dispositivo
                 grdVariabili.Cols(grdVariabiliCols.Dispositivo).Visible = False
 
                 ' Rebinds the device grid only when the connection changes, so it is not rebuilt
