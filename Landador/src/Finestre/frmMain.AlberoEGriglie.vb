@@ -198,7 +198,7 @@ Namespace Finestre
                 With grdVariabili
                     .Cols(grdVariabiliCols.Attivo).AllowEditing = Not dRun
                     .Cols(grdVariabiliCols.Description).AllowEditing = Not dRun
-                    ' Column 4 is shown only while running. Edits to it do not mark the project
+                    ' The new-value column is shown only while running. Edits to it do not mark the project
                     ' modified (see grd_AfterEdit).
                     .Cols(grdVariabiliCols.NuovoValore).Visible = dRun
                     .Cols(grdVariabiliCols.NuovoValore).Style.BackColor = mColoreColonneModificabili
@@ -335,7 +335,7 @@ Namespace Finestre
 
         Private Sub grd_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles grdVariabili.AfterEdit, grdConnessioni.AfterEdit, grdDisp.AfterEdit
             If CType(sender, C1.Win.C1FlexGrid.C1FlexGrid) Is grdVariabili Then
-                ' Column 4 edits are treated as live writes (see SetUnboundValue), so they do not
+                ' New-value column edits are treated as live writes (see SetUnboundValue), so they do not
                 ' flag the project as changed.
                 If e.Col <> grdVariabiliCols.NuovoValore Then mLandadorApplication.Modificato = True
             Else

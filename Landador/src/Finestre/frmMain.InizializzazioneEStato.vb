@@ -61,7 +61,7 @@ Namespace Finestre
             SetText()
 
             mColoreColonneModificabili = Color.LemonChiffon
-            ' Taken from column 2 before any column is recoloured, so it holds the grid's default
+            ' Taken from the Name column before any column is recoloured, so it holds the grid's default
             ' back colour.
             mColoreStandard = grdVariabili.Cols(grdVariabiliCols.Name).Style.BackColor
             Me.TabControl.Dock = DockStyle.Fill
@@ -86,7 +86,7 @@ Namespace Finestre
                 .Add(StatoEnum.Indefinito, MyImageList1.ImageList.Images(StatoEnum.Indefinito.ToString))
                 .Add(StatoEnum.LastKnowValue, MyImageList1.ImageList.Images(StatoEnum.LastKnowValue.ToString))
             End With
-            ' Column 0 shows only the state icon, centred, with no text.
+            ' The Status column shows only the state icon, centred, with no text.
             With grdVariabili.Cols(grdVariabiliCols.Status)
                 .ImageMap = mImgVariableMap
                 .ImageAndText = False
