@@ -198,8 +198,8 @@ Namespace Finestre
                 With grdVariabili
                     .Cols(grdVariabiliCols.Attivo).AllowEditing = Not dRun
                     .Cols(grdVariabiliCols.Description).AllowEditing = Not dRun
-                    ' The new-value column is shown only while running. Edits to it do not mark the project
-                    ' modified (see grd_AfterEdit).
+                    ' The new-value column is shown only while running. Edits to it do not mark the
+                    ' project modified (see grd_AfterEdit).
                     .Cols(grdVariabiliCols.NuovoValore).Visible = dRun
                     .Cols(grdVariabiliCols.NuovoValore).Style.BackColor = mColoreColonneModificabili
                 End With
@@ -335,8 +335,8 @@ Namespace Finestre
 
         Private Sub grd_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles grdVariabili.AfterEdit, grdConnessioni.AfterEdit, grdDisp.AfterEdit
             If CType(sender, C1.Win.C1FlexGrid.C1FlexGrid) Is grdVariabili Then
-                ' New-value column edits are treated as live writes (see SetUnboundValue), so they do not
-                ' flag the project as changed.
+                ' New-value column edits are treated as live writes (see SetUnboundValue), so they
+                ' do not flag the project as changed.
                 If e.Col <> grdVariabiliCols.NuovoValore Then mLandadorApplication.Modificato = True
             Else
                 mLandadorApplication.Modificato = True
@@ -525,9 +525,9 @@ Namespace Finestre
             ' must not be Nothing.
             If s Is nodoDispositivo OrElse s Is nodoDispositivo.Parent Then
                 Dim t As Date = Now
-                ' Refreshes closer together than 400 ms are dropped, not queued. For example,
-                ' calls at 0, 250 and 500 ms refresh at 0 and 500 only. On the first call mUltimoAggiornamento is
-                ' Date.MinValue, so that call always passes.
+                ' Refreshes closer together than 400 ms are dropped, not queued. For example, calls
+                ' at 0, 250 and 500 ms refresh at 0 and 500 only. On the first call
+                ' mUltimoAggiornamento is Date.MinValue, so that call always passes.
                 If (t - mUltimoAggiornamento).TotalMilliseconds <= 400 Then Return
                 bsVariabile.ResetBindings(False)
                 gridShowSort()

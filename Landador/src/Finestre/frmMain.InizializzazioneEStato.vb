@@ -61,8 +61,8 @@ Namespace Finestre
             SetText()
 
             mColoreColonneModificabili = Color.LemonChiffon
-            ' Taken from the Name column before any column is recoloured, so it holds the grid's default
-            ' back colour.
+            ' Taken from the Name column before any column is recoloured, so it holds the grid's
+            ' default back colour.
             mColoreStandard = grdVariabili.Cols(grdVariabiliCols.Name).Style.BackColor
             Me.TabControl.Dock = DockStyle.Fill
             grdVariabili.Dock = DockStyle.Fill

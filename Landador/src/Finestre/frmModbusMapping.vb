@@ -144,7 +144,7 @@ Friend Class frmModbusMapping
         registroBitAperto = False
 
         For Each DriverVariable In variabili
-            ' registroBitAperto is True while the last variable was a boolean in a register not yet full.
+            ' registroBitAperto is True while the last variable was a boolean in a part-filled register.
             If registroBitAperto = True Then
                 If Not DriverVariable.TipoDati = Driver.ProtocolDataType.TYPE_BOOLEAN Then
                     '  se il tipo dati della variabile trascinata

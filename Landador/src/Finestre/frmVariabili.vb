@@ -267,8 +267,8 @@ Friend Class frmVariabili
         txtScaledHigh.MaxValue = sOrig
         txtScaledLow.MaxValue = sOrig
 
-        ' A new variable starts from the cancella defaults. Then the output-register area is selected
-        ' by value, which overrides the index set in cancella.
+        ' A new variable starts from the cancella defaults. Then the output-register area is
+        ' selected by value, which overrides the index set in cancella.
         If mNuova Then
             cancella()
             cmbTipo.SelectedValue = CInt(ProtocolArea.OutputRegister)

@@ -1550,9 +1550,9 @@ Partial Public Class frmDatabaseMain
                 If selezionato AndAlso Me.ActiveControl Is grdVariabili Then
                     'seleziona l'offset
                     Dim r As C1.Win.C1FlexGrid.CellRange = grdVariabili.Selection
-                    ' nRigheChiave is 1 for every device: the first variable row (row 1) holds the table's
-                    ' key, Timestamp or, when the device is bidirectional, ID, and stays fixed. It
-                    ' can't be deleted, and no row may move up into it.
+                    ' nRigheChiave is 1 for every device: the first variable row (row 1) holds the
+                    ' table's key, Timestamp or, when the device is bidirectional, ID, and stays
+                    ' fixed. It can't be deleted, and no row may move up into it.
                     Dim nRigheChiave As Integer = 1
 
                     'stabilisce se si può eseguire lo shift

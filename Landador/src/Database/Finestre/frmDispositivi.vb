@@ -125,9 +125,9 @@ Public Class frmDispositivi
                 .BidirectionalUpdateInterval = CType(cmbBidirectionalUpdate.SelectedValue, SyncTimer.Intervals)
 
                 ' A bidirectional device keeps an "ID" variable of TipoDati INT32, and a sampled one
-                ' keeps a "Timestamp" variable of TipoDati db_datetime. Switching mode removes the other
-                ' mode's variable and adds the needed one at index 0. If one with the right name
-                ' and type already exists, it is kept where it is.
+                ' keeps a "Timestamp" variable of TipoDati db_datetime. Switching mode removes the
+                ' other mode's variable and adds the needed one at index 0. If one with the right
+                ' name and type already exists, it is kept where it is.
                 If .BidirectionalUpdate <> oldBidirectionalUpdate Then
                     Dim v As Driver.Variabile
                     Dim needAdd As Boolean
